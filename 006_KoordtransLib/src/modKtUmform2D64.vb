@@ -1,0 +1,4 @@
+Partial Module modKtUmform2D64
+
+
+End Module
