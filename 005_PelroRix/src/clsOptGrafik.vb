@@ -12,6 +12,7 @@ Public Class clsOptGrafik
     ''' Metres per pixel at 96 dpi: 0.0254 / 96 is about 0.000265.
     ''' </summary>
     Private Const BPMETER_96 As Single = 0.000265
+    Public Const DEV_PRINTER As Long = 1
 #Region "Declarations"
     Private mMinY As Double
     Private mMinX As Double

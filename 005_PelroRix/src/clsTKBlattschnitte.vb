@@ -30,16 +30,15 @@ Public Class clsTKBlattschnitte
     End Property
 
     ''' <summary>
-    ''' Obsolete with the error flag set, so callers cannot use it, but Ini and Ini2 still fill the
-    ''' field.
+    ''' Filled by Ini and Ini2; the sheet grid of the graphic view draws through it.
     ''' </summary>
-    <Obsolete("not available by now - Nov2009", True)> ReadOnly Property SchnitteY() As ArrayList
+    ReadOnly Property SchnitteY() As ArrayList
         Get
             SchnitteY = mSchnitteY
         End Get
     End Property
 
-    <Obsolete("not available by now - Nov2009", True)> ReadOnly Property SchnitteX() As ArrayList
+    ReadOnly Property SchnitteX() As ArrayList
         Get
             SchnitteX = mSchnitteX
         End Get

@@ -7,6 +7,10 @@ Public Class clsViewGrafikEventArgs
     ''' </summary>
     Public Const VIEWGRAFIKEVENT_WINMOVED As Integer = 2
     Public Const VIEWGRAFIKEVENT_WINMOVEEND As Integer = 3
+    Public Enum WhatTodo
+        ViewGrafikMove = VIEWGRAFIKEVENT_WINMOVED
+        ViewGrafikClose = VIEWGRAFIKEVENT_WINMOVEEND
+    End Enum
     ''' <summary> Modus
     ''' </summary>
     Public Id As Integer
