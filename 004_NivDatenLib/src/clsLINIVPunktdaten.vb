@@ -406,9 +406,9 @@ lReadFromFileEnd:
             ' The terminator is 7 spaces followed by -99. ReadFromFile recognises it by the
             ' trimmed PKZ "-99".
             Abschluss = ("       -99")
-            ' With an empty format, the terminator is padded to 91 characters with "%" in column
+            ' In the old format, the terminator is padded to 91 characters with "%" in column
             ' 91.
-            If mLINIVFormat = "" Then
+            If mLINIVFormat = LINIVFORMATOLD Then
                 ZeileOut = Space(91)
                 Mid(ZeileOut, 1) = Abschluss
                 Mid(ZeileOut, 91) = "%"

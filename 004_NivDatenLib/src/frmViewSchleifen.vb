@@ -474,7 +474,7 @@ Public Class frmViewSchleifen
             liniPunkteFrm.Punkte = mSchleifen.Punkte
             ' The point window also reports here, which is where Id 10 takes the point from
             ' Punkte.AktPunkt.
-            liniPunkteFrm.NivDatenEvent = New NivDatenEventHandler(AddressOf OnNivDatenEvent)
+            AddHandler liniPunkteFrm.NivDaten, AddressOf OnNivDatenEvent
             liniPunkteFrm.Show()
             Me.AddOwnedForm(liniPunkteFrm)
         Else

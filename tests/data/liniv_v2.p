@@ -1,0 +1,9 @@
+LINIV-Punktdateiformat 20080901
+LAGE ETRS89
+HÖHE DHHN2016
+SCHWERE DHSN2016
+* Kommentar
+3512900125;1; 1;1;  123.456;160;2019;01;Musterpunkt A                 ;32512345.678;5612345.678;100;981234.567;130
+3512900126;1;  ;1;  124.001;160;2019;01;Musterpunkt B                 ;32512845.120;5612650.300;100;          ;   
+       -99
+nach dem Ende
