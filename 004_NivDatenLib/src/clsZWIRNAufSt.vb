@@ -97,8 +97,8 @@ NextCommand:
     Public Sub New()
     End Sub
     ''' <summary>
-    ''' Writes only STPKT, ZW, R1 and V1, with value widths 3, 3, 6 and 6. An exception returns the
-    ''' text built so far.
+    ''' Writes STPKT, ZW, R1 and V1, with value widths 3, 3, 6 and 6, then R2 and V2 (width 6) when
+    ''' the setup has them. An exception returns the text built so far.
     ''' </summary>
     Public Function WriteToString() As String
         'Schreibt den Inhalt als  String
@@ -116,6 +116,9 @@ NextCommand:
             WriteToString = WriteToString & " " & _
                 FormatExpStr("V1", AUSP3) & " " & _
                 FormatStr(mDaten.Item("V1"), AUSP3 + 4)
+            If mDaten.ContainsKey("R2") Then WriteToString = WriteToString & " " & _
+                FormatExpStr("R2", AUSP5) & " " & FormatStr(mDaten.Item("R2"), AUSP6) & " " & _
+                FormatExpStr("V2", AUSP7) & " " & FormatStr(mDaten.Item("V2"), AUSP8)
         Catch
         End Try
     End Function

@@ -88,6 +88,7 @@ Public Class clsZWIRNStrecken
                 ' The VERSION line itself also goes through the row-type dispatch. Rows matching
                 ' no type are not parsed.
                 RowType = CStr(Tokens(0))
+                ErrCol = Nothing
                 If CurrStrecke.IsIdent(RowType) Then
                     ErrCol = CurrStrecke.AddIdent(Tokens)
                 ElseIf CurrStrecke.IsHeader(RowType) Then
