@@ -544,9 +544,9 @@ Public Class ClsLINIVStrecke
         'Umrechnen auf 0 Nachkommastellen & mal 100000
 
         Datum = CDbl(mDH)
-        ' Inverse of the scaling in InputData: 1.2345 becomes 123450. Floor rounds toward
-        ' negative infinity, also for negative values.
-        Datum = Math.Floor(Datum * 10 ^ 5)
+        ' Inverse of the scaling in InputData: 1.2345 becomes 123450. Rounded, because the
+        ' product of a binary double can fall just short, e.g. 1.001 gives 100099.99999999999.
+        Datum = Math.Round(Datum * 10 ^ 5)
 
         Mid(strZeile, strpos + 21, 9) = Format2(Datum, "########0")
 
@@ -778,7 +778,7 @@ Public Class ClsLINIVStrecke
         ' Only the exact, case-sensitive text "ETRS89" picks the first system; any other value
         ' falls back to the second.
         If SystemLage = "ETRS89" Then
-            gKT.DEFSYSTEM(1, 4, 1, Eintrag)
+            gKT.DEFSYSTEM(1, 4, 2, Eintrag)
         Else
             gKT.DEFSYSTEM(1, 1, 1, Eintrag)
         End If

@@ -158,9 +158,9 @@ Public Class clsKalLatte   'Kalibrierdatei welche nur die Messdaten enthält, nu
         Get
             On Error GoTo L0
 
-            ' This counts mKalT1 and mKalT2, which only ReadFileFromCCD fills. If either is
-            ' Nothing, the error handler leaves the result at 0.
-            AnzTeilStriche = mKalT1.StrichVerb.Count + mKalT2.StrichVerb.Count
+            ' Strokes of both divisions, as ReadKaldatei and ReadFileFromCCD fill them. If either
+            ' is Nothing, the error handler leaves the result at 0.
+            AnzTeilStriche = mKalTKl.StrichVerb.Count + mKalTGr.StrichVerb.Count
 
 L0:
         End Get
@@ -672,7 +672,7 @@ L0:
                         For i = 0 To lineLength - 1
                             rZeile = LineInput(iFile)
 
-                            For j = 0 To 9
+                            For j = 0 To Math.Min(9, ivAnzTeilStrich1 - i * 10 - 1)
 
                                 iStrich = iStrich + 1
                                 oKalStrichVerb = New clsKalStrichVerb
@@ -702,7 +702,7 @@ L0:
 
                             rZeile = LineInput(iFile)
 
-                            For j = 0 To 9
+                            For j = 0 To Math.Min(9, ivAnzTeilStrich2 - i * 10 - 1)
 
                                 iStrich = iStrich + 1
                                 oKalStrichVerb = New clsKalStrichVerb
@@ -1541,7 +1541,7 @@ L0:
 
         ' The writer is created outside the Try, so a failure to create the file throws to the
         ' caller instead of landing in the returned collection.
-        wrfile = New StreamWriter(Filename, False, Encoding.UTF8)
+        wrfile = New StreamWriter(Filename, False, Encoding.Default)
 
         Try
             'Wird beim Lesen nicht überprüft; Latte 1, übergeben

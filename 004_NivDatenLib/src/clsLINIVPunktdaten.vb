@@ -29,7 +29,7 @@ Public Class clsLINIVPunktdaten
             ' MyBase.Add is discarded, and the point may then not be in the list.
             rPunkt.SystemLage = Me.SystemLage
             rPunkt.SystemHoehe = Me.SystemHoehe
-            rPunkt.SystemHoehe = Me.SystemSchwere
+            rPunkt.SystemSchwere = Me.SystemSchwere
 
             MyBase.Add(PKZ, rPunkt)
         Catch
@@ -65,7 +65,7 @@ Public Class clsLINIVPunktdaten
         Try
             rPunkt.SystemLage = SystemLage
             rPunkt.SystemHoehe = SystemHoehe
-            rPunkt.SystemHoehe = SystemSchwere
+            rPunkt.SystemSchwere = SystemSchwere
             MyBase.Add(PKZ, rPunkt)
         Catch ex As Exception
             AktErr = New clsErrCol("Fehler beim Hinzufügen " & ex.Message)
