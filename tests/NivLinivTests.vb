@@ -170,6 +170,14 @@ Public Class NivLinivTests
         Next
     End Sub
 
+    ''' <summary>Schließt die Unterfenster vor dem Fenster, damit keines erst vom Finalizer abgeräumt wird.</summary>
+    Private Shared Sub Schliessen(ByVal Frm As Form)
+        For Each Unter As Form In Frm.OwnedForms
+            Schliessen(Unter)
+        Next
+        Frm.Close()
+    End Sub
+
     Private Shared Function Liste(ByVal Frm As Form, ByVal Name As String) As ListView
         Return CType(Frm.Controls.Find(Name, True)(0), ListView)
     End Function
@@ -247,7 +255,7 @@ Public Class NivLinivTests
             CType(Frm.Controls.Find("cmdPunkte", True)(0), Button).PerformClick()
             Dim FrmP As Form = Frm.OwnedForms.Single(Function(f) TypeOf f Is frmViewLINIVPunkte)
             Assert.Equal(5, Liste(FrmP, "viewPunkte").Items.Count)
-            Frm.Close()
+            Schliessen(Frm)
         End Using
     End Sub
 
