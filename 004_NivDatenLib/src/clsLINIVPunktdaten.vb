@@ -29,7 +29,7 @@ Public Class clsLINIVPunktdaten
             ' MyBase.Add is discarded, and the point may then not be in the list.
             rPunkt.SystemLage = Me.SystemLage
             rPunkt.SystemHoehe = Me.SystemHoehe
-            rPunkt.SystemHoehe = Me.SystemSchwere
+            rPunkt.SystemSchwere = Me.SystemSchwere
 
             MyBase.Add(PKZ, rPunkt)
         Catch
@@ -65,7 +65,7 @@ Public Class clsLINIVPunktdaten
         Try
             rPunkt.SystemLage = SystemLage
             rPunkt.SystemHoehe = SystemHoehe
-            rPunkt.SystemHoehe = SystemSchwere
+            rPunkt.SystemSchwere = SystemSchwere
             MyBase.Add(PKZ, rPunkt)
         Catch ex As Exception
             AktErr = New clsErrCol("Fehler beim Hinzufügen " & ex.Message)
@@ -406,9 +406,9 @@ lReadFromFileEnd:
             ' The terminator is 7 spaces followed by -99. ReadFromFile recognises it by the
             ' trimmed PKZ "-99".
             Abschluss = ("       -99")
-            ' With an empty format, the terminator is padded to 91 characters with "%" in column
+            ' In the old format, the terminator is padded to 91 characters with "%" in column
             ' 91.
-            If mLINIVFormat = "" Then
+            If mLINIVFormat = LINIVFORMATOLD Then
                 ZeileOut = Space(91)
                 Mid(ZeileOut, 1) = Abschluss
                 Mid(ZeileOut, 91) = "%"
