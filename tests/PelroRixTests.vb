@@ -172,6 +172,31 @@ Public Class PelroRixTests
         Assert.Equal(5333226.3715, x2, 0.001)
     End Sub
 
+    <Fact>
+    Public Sub UmringUndPunktImUmring()
+        ' wie ClsELNOLIODoc: Umring der Stützpunkte (natürlich oder bestimmend), als Grenze geladen,
+        ' dann IsExSP je Neupunkt; der Mittelpunkt des Quadrats gehört nicht zum Umring
+        Dim sp As New PelroRix.clsYXKoordinaten
+        Dim y() As Double = {32500000, 32500100, 32500100, 32500000, 32500050}
+        Dim x() As Double = {5800000, 5800000, 5800100, 5800100, 5800050}
+        For i As Integer = 0 To 4
+            sp.Add(New PelroRix.clsYXKoordinate(y(i), x(i)))
+        Next
+        For Each natuerlich As Boolean In {True, False}
+            Dim umring As New PelroRix.clsUmring With {.bNatural = natuerlich}
+            umring.IniBySP(sp)
+            Assert.Null(umring.BerechneUmring(natuerlich, 150))
+            Dim ring As PelroRix.clsYXKoordinaten = umring.GetUmring()
+            Assert.Equal(4, ring.Count)
+            Assert.DoesNotContain(ring.Cast(Of PelroRix.clsYXKoordinate), Function(p) p.Y = 32500050)
+
+            Dim grenze As New PelroRix.clsUmring
+            grenze.IniByUmringPunkte(ring)
+            Assert.Equal("", grenze.IsExSP(32500060, 5800040))
+            Assert.Equal(" liegt ausserhalb des Stützpunktfeldes", grenze.IsExSP(32500150, 5800040))
+        Next
+    End Sub
+
     ''' <summary>
     ''' Wie frmViewIsoGrafik: GetMinMaxYX und ZeichneGrafik überschrieben, Daten gesetzt, Show.
     ''' </summary>
