@@ -1538,10 +1538,10 @@ L0:
 
         WriteKaldatei = New clsErrCol
 
-
         ' The writer is created outside the Try, so a failure to create the file throws to the
-        ' caller instead of landing in the returned collection.
-        wrfile = New StreamWriter(Filename, False, Encoding.Default)
+        ' caller instead of landing in the returned collection. No byte-order mark: ReadKaldatei
+        ' reads through FileOpen, which does not skip one.
+        wrfile = New StreamWriter(Filename, False, New UTF8Encoding(False))
 
         Try
             'Wird beim Lesen nicht überprüft; Latte 1, übergeben
