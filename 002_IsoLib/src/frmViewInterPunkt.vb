@@ -4,7 +4,7 @@ Imports PelroRix.modFB712EngTools
 Public Class frmViewInterPunkt
 
     Private mPunkt As clsInterPunkt
-    Public ViewGrafikEvent As ViewGrafikEventHandler
+    Public Event ViewGrafik As ViewGrafikEventHandler
 
     Public Property Punkt As clsInterPunkt
         Get

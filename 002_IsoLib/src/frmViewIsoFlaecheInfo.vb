@@ -39,8 +39,5 @@ Public Class frmViewIsoFlaecheInfo
 
     End Sub
 
-    ''' <summary>
-    ''' A plain delegate field, so assigning it replaces any earlier handler.
-    ''' </summary>
-    Public IsoLibEvent As IsoLibEventHandler = Nothing
+    Public Event IsoLib As IsoLibEventHandler
 End Class

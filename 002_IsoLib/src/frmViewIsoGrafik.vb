@@ -285,16 +285,16 @@ Public Class frmViewIsoGrafik
                 obj = mSP.GetByIndex(i)
                 y = obj.Y * opt.MassY
                 x = -obj.X * opt.MassX
-                If mViews And VIEWS_SYMBOL Then DrawSignaturSingle(graph, y, x, mBrushSP, PenBlack, opt)
+                If mViews And VIEW_SIGNATUR Then DrawSignaturSingle(graph, y, x, mBrushSP, PenBlack, opt)
                 ' And binds tighter than Or, so this reads (PKZ flag) Or (name flag).
-                If mViews And VIEWS_PKZ Or mViews And VIEWS_NAME Then DrawPKZSingle(graph, y, x, obj.PKZ, opt)
+                If mViews And VIEW_PKZ Or mViews And VIEW_PKZOHNETK Then DrawPKZSingle(graph, y, x, obj.PKZ, opt)
 
-                ' Stützpunkt values follow the base flag VIEWS_WERT. Neupunkt values further down
+                ' Stützpunkt values follow the base flag VIEW_NHOEHEN. Neupunkt values further down
                 ' follow VIEWISO_INTERPOLWERTE instead.
-                If mViews And VIEWS_WERT Then
+                If mViews And VIEW_NHOEHEN Then
                     DrawInterWert(graph, y, x, Format2(obj.InterWert, mViewFormatInterwert), opt)
                 End If
-                If mViews And VIEWS_VEKTOR Then
+                If mViews And VIEW_VEKTOR Then
                     ' The vector length is the value times the height scale. Zero and positive
                     ' values are drawn blue, negative values red.
                     vektor = obj.InterWert * opt.MassH
@@ -314,12 +314,12 @@ Public Class frmViewIsoGrafik
                 obj = mNP.GetByIndex(i)
                 y = obj.Y * opt.MassY
                 x = -obj.X * opt.MassX
-                If mViews And VIEWS_SYMBOL Then DrawSignaturSingle(graph, y, x, mBrushNP, PenBlack, opt)
-                If mViews And VIEWS_PKZ Or mViews And VIEWS_NAME Then DrawPKZSingle(graph, y, x, obj.PKZ, opt)
+                If mViews And VIEW_SIGNATUR Then DrawSignaturSingle(graph, y, x, mBrushNP, PenBlack, opt)
+                If mViews And VIEW_PKZ Or mViews And VIEW_PKZOHNETK Then DrawPKZSingle(graph, y, x, obj.PKZ, opt)
                 If mViewsIso And VIEWISO_INTERPOLWERTE Then
                     DrawInterWert(graph, y, x, Format2(obj.InterWert, mViewFormatInterwert), opt)
                 End If
-                If mViews And VIEWS_VEKTOR Then
+                If mViews And VIEW_VEKTOR Then
                     vektor = obj.InterWert * opt.MassH
                     If vektor >= 0 Then
                         penV = penBlue
@@ -330,7 +330,7 @@ Public Class frmViewIsoGrafik
                 End If
             Next
         End If
-        If mViews And VIEWS_UMRING Then
+        If mViews And VIEW_UMRING Then
             ShowUmring(graph, opt, opt.MassY, opt.MassX, Umring)
         End If
 
@@ -344,12 +344,12 @@ Public Class frmViewIsoGrafik
 
     Public Overrides Sub DoAfterSetViews()
         MyBase.DoAfterSetViews()
-        If (mViews And VIEWS_UMRING) = VIEWS_UMRING Then
-            DoAfterChangeView(VIEWS_UMRING, True)
+        If (mViews And VIEW_UMRING) = VIEW_UMRING Then
+            DoAfterChangeView(VIEW_UMRING, True)
             menViewUmringSP.Checked = True
         End If
-        If (mViews And VIEWS_VEKTOR) = VIEWS_VEKTOR Then
-            DoAfterChangeView(VIEWS_VEKTOR, True)
+        If (mViews And VIEW_VEKTOR) = VIEW_VEKTOR Then
+            DoAfterChangeView(VIEW_VEKTOR, True)
             menViewVektor.Checked = True
         End If
     End Sub
@@ -720,7 +720,7 @@ oops:
                 lPen = LpIso.H Mod faktor
                 nextView = j * 65793
                 ' Each line needs at least one point. A line with a single point draws no segment.
-                nextPunkt = LpIso.Item(0)
+                nextPunkt = LpIso.IsoPunkt(0)
                 y1Double = nextPunkt.Y
                 x1Double = nextPunkt.X
                 x1 = y1Double * massY
@@ -728,7 +728,7 @@ oops:
                 pPen = pen1
                 breite = LpIso.H
                 For i = 1 To anz - 1
-                    nextPunkt = LpIso.Item(i)
+                    nextPunkt = LpIso.IsoPunkt(i)
                     y2Double = nextPunkt.Y
                     x2Double = nextPunkt.X
                     x2 = y2Double * massY
@@ -1149,7 +1149,7 @@ Fehler:
         s = "Maßstab Lage: 1: " & Trim(Format2(opt.MassYWert, "########0"))
         graph.DrawString(s, fontA10, Brushes.Black, yLeft, xUnten, param)
 
-        If mViews And VIEWS_VEKTOR Then
+        If mViews And VIEW_VEKTOR Then
             xUnten = xUnten + 4
             ' The value scale is printed only when vectors are shown.
             s = "Maßstab Interpolationswert: 1: " & Trim(Format2(opt.MassZahlH, "########0"))
@@ -1438,7 +1438,7 @@ Fehler:
             If Umring Is Nothing Then Umring = Me.MakeUmring
         End If
 
-        If view And VIEWS_VEKTOR Then
+        If view And VIEW_VEKTOR Then
             ShowMassV = bSet
         End If
 
@@ -1695,11 +1695,11 @@ Fehler:
     End Sub
 
     Private Sub menViewVektor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        menViewVektor.Checked = ChangeView(VIEWS_VEKTOR)
+        menViewVektor.Checked = ChangeView(VIEW_VEKTOR)
     End Sub
 
     Private Sub menViewUmringSP_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        menViewUmringSP.Checked = ChangeView(VIEWS_UMRING)
+        menViewUmringSP.Checked = ChangeView(VIEW_UMRING)
     End Sub
 
     Private Sub menViewInUmring_Click(ByVal sender As Object, ByVal e As System.EventArgs)
