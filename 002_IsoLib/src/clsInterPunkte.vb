@@ -297,9 +297,9 @@ L0:
                 If Not Fehlerhaft Then
                     p = New clsInterPunkt
                     p.PKZ = PKZ
-                    ' Key is the line index minus the header lines. WriteFileAs treats a Key of 0
+                    ' Key is the index of the point's line in mText. WriteFileAs treats a Key of 0
                     ' or more as a point read from a file.
-                    p.Key = i - nHeaderSp
+                    p.Key = i
                     p.YStr = hy
                     p.XStr = hx
                     If bWithInterWert Then
