@@ -23,7 +23,7 @@ Public Class IsoLibTests
             Assert.Null(Punkte.LiesDatei(Daten("inter_koeff.txt"), True, True))
             Assert.Equal("20151110", Punkte.FileFormat)
             Assert.Equal("ETRS89", Punkte.SystemLage)
-            Assert.Equal(3, Punkte.Count)
+            Assert.Equal(4, Punkte.Count)
             Assert.Equal(3.5, Punkt(Punkte, "P3").InterWert)        ' Dezimalkomma
             Assert.Equal(-0.5, Punkt(Punkte, "P2").Koeff)
             Assert.Equal(0.25, Punkte.Koeff2)
@@ -33,14 +33,14 @@ Public Class IsoLibTests
             Dim Wieder As New clsInterPunkte
             Assert.Null(Wieder.LiesDatei(Datei, True, True))
             Assert.Equal(clsInterPunkte.FILEFORMAT_OLD, Wieder.FileFormat)
-            Assert.Equal(3, Wieder.Count)
+            Assert.Equal(4, Wieder.Count)
             Assert.Equal(32512100.0, Punkt(Wieder, "P2").Y)
             Assert.Equal(0.75, Punkt(Wieder, "P3").Koeff)
             Assert.Equal(3.5, Wieder.Koeff3)
 
             Assert.Null(Wieder.WriteFileAs(Datei, False))
             Assert.Null(Wieder.LiesDatei(Datei, True, False))
-            Assert.Equal(3, Wieder.Count)
+            Assert.Equal(4, Wieder.Count)
             Assert.Equal(1.5, Punkt(Wieder, "P1").InterWert)
         Finally
             File.Delete(Datei)
@@ -78,6 +78,55 @@ Public Class IsoLibTests
         Assert.Equal(25.0, Wert, 9)
         Assert.NotNull(Ip.Konvert(1000, 1000, Wert))
         Assert.Equal(0.0, Wert)
+    End Sub
+
+    <Fact>
+    Public Sub MultiquadratischUndMitGespeichertenKoeffizienten()
+        ' wie ELNOLIO: Koeffizienten rechnen, mit der Punktdatei speichern, später damit interpolieren
+        Dim Punkte As New clsInterPunkte
+        Dim Ip As New clsInterpol
+        Dim Wert, Mitte As Double
+        Dim Datei As String = Path.GetTempFileName()
+        Try
+            Punkte.LiesDatei(Daten("inter_koeff.txt"), True, True)
+            Assert.Null(Ip.IniInterFirst(clsInterpol.ARTINT_MULTI, Punkte))
+            Assert.True(Punkte.WithKoeff)
+            Assert.Null(Ip.Konvert(32512100.0, 5612100.0, Wert))
+            Assert.Equal(0.5, Wert, 6)      ' auf dem Stützpunkt P4, die Ebene hätte 1,5
+            Assert.Null(Ip.Konvert(32512030.0, 5612020.0, Mitte))
+
+            Assert.Null(Punkte.WriteFileAs(Datei, True))
+            Dim Gelesen As New clsInterPunkte
+            Assert.Null(Gelesen.LiesDatei(Datei, True, True))
+            Dim Ip2 As New clsInterpol
+            Assert.Null(Ip2.IniInterFirst(clsInterpol.ARTINT_MULTIKOEFF, Gelesen))
+            Assert.Null(Ip2.Konvert(32512030.0, 5612020.0, Wert))
+            Assert.Equal(Mitte, Wert, 6)
+        Finally
+            File.Delete(Datei)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NaturalNeighbour()
+        ' Werte aus der Ebene 2 + 0,01 Y - 0,03 X: innerhalb des Umrings wird sie genau getroffen
+        Dim Ip As New clsInterpol
+        Dim Wert As Double
+        Assert.Null(Ip.IniInterFirst(clsInterpol.ARTINT_NATURAL, 5))
+        For Each P As Double() In {New Double() {0, 0}, New Double() {100, 0}, New Double() {0, 100}, New Double() {100, 100}, New Double() {40, 60}}
+            Assert.Null(Ip.AddSP(P(0), P(1), 2 + 0.01 * P(0) - 0.03 * P(1), 0))
+        Next
+        Assert.Null(Ip.Konvert(30, 70, Wert))
+        Assert.Equal(2 + 0.3 - 2.1, Wert, 9)
+        ' außerhalb: nur eine Warnung; ein Punkt gleicher Lage wird abgewiesen
+        Dim Err As PelroRix.clsErrCol = Ip.Konvert(200, 50, Wert)
+        Assert.NotNull(Err)
+        Assert.Equal(0, Err.ErrCode)
+        Ip = New clsInterpol
+        Assert.Null(Ip.IniInterFirst(clsInterpol.ARTINT_NATURAL, 3))
+        Ip.AddSP(0, 0, 1, 0)
+        Ip.AddSP(100, 0, 2, 0)
+        Assert.NotNull(Ip.AddSP(0, 0, 3, 0))
     End Sub
 
     ''' <summary>
