@@ -210,6 +210,27 @@ Public Class IsoLibTests
     End Sub
 
     <Fact>
+    Public Sub Schwellwertflaechen()
+        ' Schwelle 3: die Zellen 1,75 und 2,75 liegen darunter und bilden eine Gruppe mit Umring
+        Dim Iso As clsIso3 = EbenenIso()
+        Assert.Null(Iso.MakeIsoFlaechenGrpBySchwellwert(3.0, clsIso2Flaechen.USESCHWELLWERT_WERT))
+        Assert.True(Iso.IsSchwellFlaechenComplete)
+        Assert.False(Iso.IsIsoFlaechenComplete)
+        Assert.Equal(2, Iso.IsoFlaechen.AnzSchwellwertflaechen)
+        ' beide Zellen liegen in einer Spalte übereinander: eine Gruppe, ein Umring 200 x 100
+        Assert.Equal(1, Iso.IsoFlaechen.Gruppen.Count)
+        Dim Umring As ArrayList = CType(Iso.IsoFlaechen.GrpPolygone(0), ArrayList)
+        Dim Ys As New List(Of Double), Xs As New List(Of Double)
+        For Each K As PelroRix.clsYXKoordinate In Umring
+            Ys.Add(K.Y)
+            Xs.Add(K.X)
+        Next
+        Assert.Equal(6, Umring.Count)
+        Assert.Equal({1000.0, 1200.0}, {Ys.Min(), Ys.Max()})
+        Assert.Equal({5000.0, 5100.0}, {Xs.Min(), Xs.Max()})
+    End Sub
+
+    <Fact>
     Public Sub DreiDAnsichtAufGelaendemodell()
         ' wie frmViewIsoGrafik.Show3D: Überhöhung auf 1000 Einheiten, Gitter aus clsIso3
         Dim Iso As clsIso3 = EbenenIso()

@@ -910,7 +910,6 @@ Labres:
 
                                 End If
 
-                                If Zeile > 0 Then
                                     rFlash = CType(Me.Item(Zeile * AnzY + ParallelFli - 1), clsIso2Flaeche)
                                     If Not (rFlash Is Nothing) Then
                                         If rFlash.IdxItemScala = idxWertebereich Then
@@ -922,7 +921,6 @@ Labres:
                                     Else
                                         rGruppeWw = Nothing
                                     End If
-                                End If
                             End If
 
                             If Zeile > 0 Then
