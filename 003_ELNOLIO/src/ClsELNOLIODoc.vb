@@ -1800,7 +1800,7 @@ fehler:
 
         Dim pIso As New clsIso3
         pIso.Interpol = pInterpol
-        currErrCol = pIso.IniGitter()
+        currErrCol = pIso.IniGitter(DIsoGili)
         If Not currErrCol Is Nothing Then
             purRetErrCol.Add(currErrCol)
             GoTo ExitFun
@@ -1846,7 +1846,7 @@ ExitFun:
 
         Dim pIso As New clsIso3
         pIso.Interpol = pInterpol
-        currErrCol = pIso.IniGitter()
+        currErrCol = pIso.IniGitter(DIsoGili)
         If Not currErrCol Is Nothing Then
             purRetErrCol.Add(currErrCol)
             GoTo ExitFun

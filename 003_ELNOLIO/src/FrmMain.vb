@@ -404,7 +404,7 @@ ende_:
         If rForm Is Nothing Then
             Dim rFrm As New frmEditPrj
             rFrm.Prj = mAktPrj
-            rFrm.ELNOLIOEvent = New ELNOLIOEventHandler(AddressOf OnELNOLIOEvent)
+            AddHandler rFrm.ELNOLIO, AddressOf OnELNOLIOEvent
 
             rFrm.Text = rWinName
             rFrm.MdiParent = Me
@@ -631,7 +631,7 @@ err_:
         rFrmStpkt = FindMdiFrm(WINNAME_VIEW_SP)
         If rFrmStpkt Is Nothing Then
             Dim rFrm As New frmViewELNOLIOPunkte
-            rFrm.ELNOLIOEvent = New ELNOLIOEventHandler(AddressOf OnELNOLIOEvent)
+            AddHandler rFrm.ELNOLIO, AddressOf OnELNOLIOEvent
             rFrm.IsSP = True
             rFrm.AktPrj = mAktPrj
 
@@ -655,7 +655,7 @@ err_:
         If rFrmStpkt Is Nothing Then
             Dim rFrm As New frmViewELNOLIOPunkte()
 
-            rFrm.ELNOLIOEvent = New ELNOLIOEventHandler(AddressOf OnELNOLIOEvent)
+            AddHandler rFrm.ELNOLIO, AddressOf OnELNOLIOEvent
             rFrm.IsSP = False
             rFrm.AktPrj = mAktPrj
 

@@ -354,7 +354,7 @@ ErrorHandler:
         'UmringPolygon initialisieren:
         objUmringSQL = New clsUmring
         anzPktinPoly = 0
-        If Prj.IsUmring = True Then
+        If Prj.IsUmringGrenze = True Then
             'Einlesen über Datei:
             errColl = yxKoordinate.ReadFromFile(Prj.FileGrenze)
 
@@ -679,5 +679,27 @@ ExitProc:
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' Koordinatentext aller Isolinien für einen MULTILINESTRING: "(y x, y x, ...),(...)".
+    ''' </summary>
+    Private Function CreateSQLDatenForDigiAtlas(ByVal colIsoL As ArrayList) As String
+        Dim Linien As New List(Of String)
+        For Each rIsoL As clsIso2Linie In colIsoL
+            Linien.Add(CreateSQLDatenForDigiAtlasByLinie(rIsoL))
+        Next
+        Return String.Join(",", Linien)
+    End Function
+    ''' <summary>
+    ''' Koordinatentext einer Isolinie für einen MULTILINESTRING: "(y x, y x, ...)". Die Rechtswerte
+    ''' verlieren die Zonenkennziffer, wie srid 25832 (UTM Zone 32) sie erwartet.
+    ''' </summary>
+    Private Function CreateSQLDatenForDigiAtlasByLinie(ByVal isoLinie As clsIso2Linie) As String
+        Dim Punkte As New List(Of String)
+        For Each rPunkt As clsIso2Punkt In isoLinie.Punkte
+            Punkte.Add(Trim(Format2(rPunkt.Y Mod 1000000, "0.00")) & " " & Trim(Format2(rPunkt.X, "0.00")))
+        Next
+        Return "(" & String.Join(", ", Punkte) & ")"
+    End Function
 
 End Class
