@@ -1,0 +1,30 @@
+Imports System.Reflection
+
+''' <summary>
+''' Für Aufrufe, bei denen das Programm modale Dialoge zeigt: jeder Dialog, der sich währenddessen
+''' öffnet, wird mit seinem Text (bei einer Meldung dem Meldungstext) festgehalten, auf Wunsch
+''' geprüft und mit Antwort geschlossen.
+''' </summary>
+Friend Module Dialoge
+    Public Function MitDialogen(ByVal Aktion As Action, Optional ByVal Antwort As DialogResult = DialogResult.OK, Optional ByVal Pruefe As Action(Of Form) = Nothing) As List(Of String)
+        Dim Texte As New List(Of String)
+        Dim Uhr As New Timer With {.Interval = 50}
+        AddHandler Uhr.Tick, Sub()
+                                 For Each Frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                     If Frm.Modal AndAlso Frm.Visible Then
+                                         Dim Feld As FieldInfo = Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                         Texte.Add(If(Feld Is Nothing, Frm.Text, CStr(Feld.GetValue(Frm))))
+                                         If Pruefe IsNot Nothing Then Pruefe(Frm)
+                                         Frm.DialogResult = Antwort
+                                     End If
+                                 Next
+                             End Sub
+        Uhr.Start()
+        Try
+            Aktion()
+        Finally
+            Uhr.Dispose()
+        End Try
+        Return Texte
+    End Function
+End Module
