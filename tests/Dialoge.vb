@@ -15,7 +15,7 @@ Friend Module Dialoge
                                          Dim Feld As FieldInfo = Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                                          Texte.Add(If(Feld Is Nothing, Frm.Text, CStr(Feld.GetValue(Frm))))
                                          If Pruefe IsNot Nothing Then Pruefe(Frm)
-                                         Frm.DialogResult = Antwort
+                                         If Frm.DialogResult = DialogResult.None Then Frm.DialogResult = Antwort
                                      End If
                                  Next
                              End Sub

@@ -99,7 +99,7 @@ Public Class frmEditIsoOptions
     ''' </summary>
     Private Sub frmEditIsoOptions_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' get new Values
-        If mOK = True Then
+        If mOK = True Or Me.DialogResult = DialogResult.OK Then ' Mono closes on the button's DialogResult before cmdOK_Click
             If mEditDFlaeche = True Then
                 If IsNumeric(txtDFlaeche.Text) = False Then
                     MsgBox("Abstufung Isoflächen nicht numerisch")

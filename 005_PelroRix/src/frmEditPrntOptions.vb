@@ -332,7 +332,7 @@ ErrExit:
         Dim col As clsErrCol = New clsErrCol
 
         ' Validation and saving only happen after OK. Any other close leaves mOpt unchanged.
-        If Not mCheckData Then
+        If Not mCheckData And Me.DialogResult <> DialogResult.OK Then ' Mono closes on the button's DialogResult before cmdOK_Click
             Exit Sub
         End If
 

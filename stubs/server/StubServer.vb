@@ -1,7 +1,15 @@
-' Stand-in for the web server that ELNOLIO asks for its newest version (ClsVersionen, setting
-' Versionsabfrage in Elnolio.ini). It runs on this machine only:
+' Stand-in for the web servers ELNOLIO talks to: the server that it asks for its newest version
+' (ClsVersionen, setting Versionsabfrage in Elnolio.ini) and the WMS map servers of the map
+' background (PelroRix clsWebMap, layers in section [WMSLayer] of Elnolio.ini). It runs on this
+' machine only:
 '     mono stubs/server/bin/Debug/StubServer.exe [port [version]]
 ' GET /version answers the version given on the command line (default 1.0.0.0) as plain text.
+' A WMS GetMap request (REQUEST=GetMap, BBOX=ya,xa,ye,xe, WIDTH, HEIGHT, under any path) answers a
+' PNG of WIDTH x HEIGHT pixels that it draws as the map: white, with the grid lines of the
+' requested extent every power of ten that gives about ten lines across its larger side.
+Imports System.Drawing
+Imports System.Globalization
+Imports System.IO
 Imports System.Net
 Imports System.Text
 
@@ -37,9 +45,13 @@ Public Module StubServer
                 Exit Do
             End Try
             Dim Antwort() As Byte
+            Dim Anfrage As Specialized.NameValueCollection = Ctx.Request.QueryString
             If Ctx.Request.Url.AbsolutePath.TrimEnd("/"c).EndsWith("/version", StringComparison.OrdinalIgnoreCase) Then
                 Antwort = Encoding.ASCII.GetBytes(Version)
                 Ctx.Response.ContentType = "text/plain"
+            ElseIf String.Equals(Anfrage("REQUEST"), "GetMap", StringComparison.OrdinalIgnoreCase) Then
+                Antwort = Karte(Anfrage("BBOX"), CInt(Anfrage("WIDTH")), CInt(Anfrage("HEIGHT")))
+                Ctx.Response.ContentType = "image/png"
             Else
                 Ctx.Response.StatusCode = 404
                 Antwort = Encoding.ASCII.GetBytes("nicht gefunden")
@@ -48,4 +60,26 @@ Public Module StubServer
             Ctx.Response.Close()
         Loop
     End Sub
+
+    ''' <summary>
+    ''' Kartenbild (PNG) des Ausschnitts Bbox = "ya,xa,ye,xe" (Rechtswert links, Hochwert unten,
+    ''' Rechtswert rechts, Hochwert oben): weiß mit schwarzen Gitterlinien.
+    ''' </summary>
+    Private Function Karte(ByVal Bbox As String, ByVal Breite As Integer, ByVal Hoehe As Integer) As Byte()
+        Dim b() As Double = Array.ConvertAll(Bbox.Split(","c), Function(s) Double.Parse(s, CultureInfo.InvariantCulture))
+        Dim Abstand As Double = 10 ^ Math.Floor(Math.Log10(Math.Max(b(2) - b(0), b(3) - b(1)) / 10))
+        Using Bild As New Bitmap(Breite, Hoehe), g As Graphics = Graphics.FromImage(Bild), Speicher As New MemoryStream
+            g.Clear(Color.White)
+            For y As Double = Math.Ceiling(b(0) / Abstand) * Abstand To b(2) Step Abstand
+                Dim px As Integer = CInt((y - b(0)) / (b(2) - b(0)) * Breite)
+                g.DrawLine(Pens.Black, px, 0, px, Hoehe)
+            Next
+            For x As Double = Math.Ceiling(b(1) / Abstand) * Abstand To b(3) Step Abstand
+                Dim py As Integer = CInt((b(3) - x) / (b(3) - b(1)) * Hoehe)
+                g.DrawLine(Pens.Black, 0, py, Breite, py)
+            Next
+            Bild.Save(Speicher, Imaging.ImageFormat.Png)
+            Return Speicher.ToArray()
+        End Using
+    End Function
 End Module

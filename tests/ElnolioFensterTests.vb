@@ -1,0 +1,232 @@
+Imports System.IO
+Imports System.Reflection
+Imports ELNOLIO
+
+''' <summary>
+''' Die Fenster von ELNOLIO auf dem kleinen Verfahren data/elnolio (Kopie in einem eigenen Ordner),
+''' geladen wie im Programm mit FrmMain.PrjOpenNeu.
+''' </summary>
+Public Class ElnolioFensterTests
+    Implements IDisposable
+
+    Private ReadOnly Verz As String = Path.Combine(Path.GetTempPath(), "elnolio_fenster_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Optionen() As Byte = File.ReadAllBytes(Ini.Dateipfad)
+    Private ReadOnly Frm As New FrmMain
+
+    Public Sub New()
+        Directory.CreateDirectory(Verz)
+        For Each Datei As String In Directory.GetFiles("data/elnolio")
+            File.Copy(Datei, Path.Combine(Verz, Path.GetFileName(Datei)))
+        Next
+        MitDialogen(Sub() Frm.Show())
+        Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Path.Combine(Verz, "test.ini"))))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' Fragen beim Schließen (Isowerte, Verfahren geändert) mit Ja: weiter und speichern;
+        ' das Schließen des Verfahrens schließt alle Fenster darin
+        MitDialogen(Sub() Frm.Close(), Antwort:=DialogResult.Yes)
+        Frm.Dispose()
+        File.WriteAllBytes(Ini.Dateipfad, Optionen)
+        Directory.Delete(Verz, True)
+    End Sub
+
+    Private Shared Function Feld(ByVal Frm As Control, ByVal Name As String) As Control
+        Return Frm.Controls.Find(Name, True)(0)
+    End Function
+
+    Private Shared Function Menue(ByVal Items As ToolStripItemCollection, ByVal Text As String) As ToolStripMenuItem
+        For Each Item As ToolStripMenuItem In Items.OfType(Of ToolStripMenuItem)()
+            If Item.Text = Text Then Return Item
+            Dim Unter As ToolStripMenuItem = Menue(Item.DropDownItems, Text)
+            If Unter IsNot Nothing Then Return Unter
+        Next
+        Return Nothing
+    End Function
+
+    Private Function Fenster(Of T As Form)(ByVal Titel As String) As T
+        Return Frm.MdiChildren.OfType(Of T)().Single(Function(f) f.Text = Titel)
+    End Function
+
+    ''' <summary>Geschützte Ereignismethode eines Steuerelements aufrufen (Klick, Doppelklick usw.).</summary>
+    Private Shared Sub Ereignis(ByVal Ziel As Control, ByVal Methode As String, ByVal Args As EventArgs)
+        Ziel.GetType().GetMethod(Methode, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Ziel, {Args})
+    End Sub
+
+    ''' <summary>Datei-Dialog von Mono: Dateinamen eintragen und bestätigen.</summary>
+    Private Shared Sub Datei(ByVal d As Form, ByVal Name As String)
+        Dim Knopf As Button = d.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = "Save" Or b.Text = "Open")
+        If Knopf IsNot Nothing Then
+            d.Controls.OfType(Of ComboBox)().Last(Function(c) c.GetType() Is GetType(ComboBox)).Text = Name
+            Knopf.PerformClick()
+        End If
+    End Sub
+
+    ''' <summary>Interpolation über das Menü; ihr Fortschrittsfenster schließt sich selbst.</summary>
+    Private Sub Interpolieren()
+        Assert.Contains("Interpolation erfolgreich beendet", MitDialogen(Sub() Frm.menInterpolation.PerformClick(),
+            Pruefe:=Sub(d)
+                        Do While TypeOf d Is IsoLib.frmControlInterpol AndAlso d.Visible
+                            Application.DoEvents()
+                        Loop
+                    End Sub))
+    End Sub
+
+    Private Function Grafik() As frmViewELNOLIOGrafik
+        Assert.Empty(MitDialogen(Sub() Frm.menViewGrafik.PerformClick()))
+        Return Fenster(Of frmViewELNOLIOGrafik)("Grafik")
+    End Function
+
+    Private Shared Sub Klicke(ByVal G As frmViewELNOLIOGrafik, ByVal Text As String)
+        Menue(G.ConMen1.Items, Text).PerformClick()
+    End Sub
+
+    ''' <summary>Bildpunkt eines Punktes in der Grafik.</summary>
+    Private Shared Function Bildpunkt(ByVal G As frmViewELNOLIOGrafik, ByVal Y As Double, ByVal X As Double) As Drawing.Point
+        Return New Drawing.Point(CInt(Y * G.OptView.MassY - G.OptView.YUr), CInt(-X * G.OptView.MassX - G.OptView.XUr))
+    End Function
+
+    Private Shared Function Farbe(ByVal G As frmViewELNOLIOGrafik, ByVal P As Drawing.Point) As Integer
+        Return CType(G.Pic.Image, Drawing.Bitmap).GetPixel(P.X, P.Y).ToArgb()
+    End Function
+
+    ''' <summary>Zahl der dunklen Bildpunkte (jeder zweite in beiden Richtungen) der Grafik.</summary>
+    Private Shared Function Dunkel(ByVal G As frmViewELNOLIOGrafik) As Integer
+        Dim Bild As Drawing.Bitmap = CType(G.Pic.Image, Drawing.Bitmap)
+        Dim n As Integer = 0
+        For i As Integer = 0 To Bild.Width - 1 Step 2
+            For j As Integer = 0 To Bild.Height - 1 Step 2
+                If Bild.GetPixel(i, j).GetBrightness() < 0.3 Then n += 1
+            Next
+        Next
+        Return n
+    End Function
+
+    Private Shared Function Spalte(ByVal L As frmViewELNOLIOPunkte, ByVal Titel As String) As List(Of String)
+        Dim i As Integer = L.viewPunkte.Columns.Cast(Of ColumnHeader)().First(Function(c) c.Text = Titel).Index
+        Return L.viewPunkte.Items.Cast(Of ListViewItem)().Select(Function(it) it.SubItems(i).Text.Trim()).ToList()
+    End Function
+
+    <Fact>
+    Public Sub StuetzpunktlisteSortiertZeigtPunktUndPunktlage()
+        Dim G As frmViewELNOLIOGrafik = Grafik()
+        Frm.menViewSP.PerformClick()
+        Dim L As frmViewELNOLIOPunkte = Fenster(Of frmViewELNOLIOPunkte)("Stützpunkte")
+        Assert.Equal({"4807000001", "4807000002", "4807000003", "4807000004", "4807000005"}, Spalte(L, "PKZ"))
+        Assert.Equal({"5.000", "-3.000", "12.000", "8.000", "1.500"}, Spalte(L, "Schwereanomalie"))
+        Assert.Equal("5", L.txtAnzPunkte.Text)
+
+        Ereignis(L.viewPunkte, "OnColumnClick", New ColumnClickEventArgs(Array.IndexOf(L.viewPunkte.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.Text).ToArray(), "Schwereanomalie")))
+        Assert.Equal({"4807000002", "4807000005", "4807000001", "4807000004", "4807000003"}, Spalte(L, "PKZ"))
+
+        ' Doppelklick: das Fenster des Punktes
+        L.viewPunkte.Items(4).Selected = True
+        Dim Punkt As String = ""
+        Assert.Equal({"Punktinformation"}, MitDialogen(Sub() Ereignis(L.viewPunkte, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 5, 5, 0)),
+                                                   Pruefe:=Sub(d) Punkt = Feld(d, "txtPKZ").Text & " " & Feld(d, "txtName").Text.Trim()))
+        Assert.Equal("4807000003 Hochbehaelter", Punkt)
+
+        ' Punktlage anzeigen: der Punkt rückt in die Mitte der Grafik und wird markiert
+        Ereignis(L.viewPunkte, "OnClick", EventArgs.Empty)
+        L.menShowPunktlage.PerformClick()
+        Dim Lage As Drawing.Point = Bildpunkt(G, 32515000, 5717500)
+        Assert.InRange(Lage.X - G.Pic.Width \ 2, -1, 1)
+        Assert.InRange(Lage.Y - G.Pic.Height \ 2, -1, 1)
+        Assert.Equal(Drawing.Color.GreenYellow.ToArgb(), Farbe(G, Lage))
+    End Sub
+
+    <Fact>
+    Public Sub NeupunktlisteNachDerInterpolation()
+        Interpolieren()
+        Frm.menViewNP.PerformClick()
+        Dim L As frmViewELNOLIOPunkte = Fenster(Of frmViewELNOLIOPunkte)("Neupunkte")
+        Assert.Equal({"4807000010", "4807000011"}, Spalte(L, "PKZ"))
+        ' interpolierte Anomalie zwischen denen der Stützpunkte, Schwere = Normalschwere + Anomalie
+        Dim Normal As List(Of String) = Spalte(L, "Normalschwere"), Ano As List(Of String) = Spalte(L, "Schwereanomalie")
+        For i As Integer = 0 To 1
+            Dim a As Double = Double.Parse(Ano(i), Globalization.CultureInfo.InvariantCulture)
+            Assert.InRange(a, -3.0, 12.0)
+            Assert.Equal(Math.Round(Double.Parse(Normal(i), Globalization.CultureInfo.InvariantCulture) + a).ToString(), Spalte(L, "Schwere")(i))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub GrafikZeigtPunkteZoomtSuchtUndSpeichert()
+        Dim G As frmViewELNOLIOGrafik = Grafik()
+        ' Stützpunkte blau; Neupunkte (rot) erst nach dem Einschalten
+        Assert.Equal(Drawing.Color.Blue.ToArgb(), Farbe(G, Bildpunkt(G, 32512345.678, 5712345.678)))
+        Dim Neupunkt As Drawing.Point = Bildpunkt(G, 32514800, 5714600)
+        Assert.Equal(Drawing.Color.White.ToArgb(), Farbe(G, Neupunkt))
+        Klicke(G, "Neupunkte")
+        Assert.Equal(Drawing.Color.Red.ToArgb(), Farbe(G, Neupunkt))
+
+        ' Gitterkreuze und TK25-Blattschnitte kommen dazu
+        Dim n As Integer = Dunkel(G)
+        Klicke(G, "Gitterkreuze")
+        Assert.True(Dunkel(G) > n)
+        n = Dunkel(G)
+        Klicke(G, "TK25-Blattschnitte")
+        Assert.True(Dunkel(G) > n)
+
+        ' Zoom: doppelter und halber Maßstab, Einpassen
+        Dim Mass As Double = G.OptView.MassY
+        Klicke(G, "Zoom In")
+        Assert.Equal(2 * Mass, G.OptView.MassY, 9)
+        Klicke(G, "Zoom Out")
+        Assert.Equal(Mass, G.OptView.MassY, 9)
+
+        ' Legende: die Grafik rückt neben die Werkzeugleiste
+        Dim Breite As Integer = G.Pic.Width
+        Klicke(G, "Legende")
+        Assert.True(G.panTools.Visible)
+        Assert.True(G.Pic.Left >= G.panTools.Right And G.Pic.Width < Breite)
+        Klicke(G, "Einpassen")
+        Mass = G.OptView.MassY
+
+        ' Ausschnitt: Fadenkreuz an der Maus, dann ein Rahmen von 100 x 80 Bildpunkten
+        G.WorkMouseDown(100, 50, MouseButtons.Right)
+        Klicke(G, "Ausschnitt")
+        Assert.Equal(Drawing.Color.Black.ToArgb(), Farbe(G, New Drawing.Point(99, 0)))
+        Assert.Equal(Drawing.Color.Black.ToArgb(), Farbe(G, New Drawing.Point(0, 49)))
+        G.WorkMouseMove(150, 80)
+        G.WorkMouseDown(150, 80, MouseButtons.Left)
+        G.WorkMouseMove(250, 160)
+        G.WorkMouseUp(250, 160, MouseButtons.Left)
+        Assert.Equal(Mass * Math.Min(G.Pic.Width / 100, G.Pic.Height / 80), G.OptView.MassY, 6)
+        Klicke(G, "Einpassen")
+
+        ' Punktinformation zum Punkt unter der Maus
+        Dim P As Drawing.Point = Bildpunkt(G, 32518000, 5711000)
+        G.WorkMouseDown(P.X, P.Y, MouseButtons.Right)
+        Dim Info As String = ""
+        Assert.Equal({"Punktinfo"}, MitDialogen(Sub() Klicke(G, "Punktinformation"), Pruefe:=Sub(d) Info = Feld(d, "txtPKZ").Text & " " & Feld(d, "txtY").Text & " " & Feld(d, "txtX").Text))
+        Assert.Equal("4807000002 32518000 5711000", Info)
+
+        ' Punkt suchen: markiert ihn in der Mitte; ein unbekannter wird gemeldet
+        Dim Suche = Function(PKZ As String) MitDialogen(Sub() Klicke(G, "Punkt suchen"),
+            Pruefe:=Sub(d)
+                        If TypeOf d Is PelroRix.frmEditPKZ Then
+                            Feld(d, "txtString").Text = PKZ
+                            CType(Feld(d, "cmdOK"), Button).PerformClick()
+                        End If
+                    End Sub)
+        Assert.Equal({"Bitte PKZ eingeben"}, Suche("4807000004"))
+        Assert.Equal(Drawing.Color.GreenYellow.ToArgb(), Farbe(G, Bildpunkt(G, 32510500, 5718000)))
+        Assert.Equal({"Bitte PKZ eingeben", "Punkt 4807000099 nicht gefunden"}, Suche("4807000099"))
+
+        ' Druckeinstellungen: neuer Maßstab für den Druck
+        Assert.Equal({"Druckereinstellungen"}, MitDialogen(Sub() Klicke(G, "Druckeinstellungen"), Pruefe:=Sub(d)
+                                                                                                                    Feld(d, "txtMass").Text = "25000"
+                                                                                                                    CType(Feld(d, "cmdOK"), Button).PerformClick()
+                                                                                                                End Sub))
+        Assert.Equal(25000, G.OptPrint.MassYWert)
+
+        ' Grafik speichern: JPEG in Größe des Bildes
+        Dim Jpeg As String = Path.Combine(Verz, "grafik.jpg")
+        Assert.Equal({"Save As"}, MitDialogen(Sub() Klicke(G, "Grafik speichern"), Pruefe:=Sub(d) Datei(d, Jpeg)))
+        Using Bild As Drawing.Image = Drawing.Image.FromFile(Jpeg)
+            Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg.Guid, Bild.RawFormat.Guid)
+            Assert.Equal(G.Pic.Image.Size, Bild.Size)
+        End Using
+    End Sub
+End Class
