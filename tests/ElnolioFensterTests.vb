@@ -90,13 +90,13 @@ Public Class ElnolioFensterTests
         Return CType(G.Pic.Image, Drawing.Bitmap).GetPixel(P.X, P.Y).ToArgb()
     End Function
 
-    ''' <summary>Zahl der dunklen Bildpunkte (jeder zweite in beiden Richtungen) der Grafik.</summary>
-    Private Shared Function Dunkel(ByVal G As frmViewELNOLIOGrafik) As Integer
+    ''' <summary>Zahl der nicht weißen Bildpunkte (jeder zweite in beiden Richtungen) der Grafik.</summary>
+    Private Shared Function Gezeichnet(ByVal G As frmViewELNOLIOGrafik) As Integer
         Dim Bild As Drawing.Bitmap = CType(G.Pic.Image, Drawing.Bitmap)
         Dim n As Integer = 0
         For i As Integer = 0 To Bild.Width - 1 Step 2
             For j As Integer = 0 To Bild.Height - 1 Step 2
-                If Bild.GetPixel(i, j).GetBrightness() < 0.3 Then n += 1
+                If Bild.GetPixel(i, j).ToArgb() <> Drawing.Color.White.ToArgb() Then n += 1
             Next
         Next
         Return n
@@ -161,12 +161,12 @@ Public Class ElnolioFensterTests
         Assert.Equal(Drawing.Color.Red.ToArgb(), Farbe(G, Neupunkt))
 
         ' Gitterkreuze und TK25-Blattschnitte kommen dazu
-        Dim n As Integer = Dunkel(G)
+        Dim n As Integer = Gezeichnet(G)
         Klicke(G, "Gitterkreuze")
-        Assert.True(Dunkel(G) > n)
-        n = Dunkel(G)
+        Assert.True(Gezeichnet(G) > n)
+        n = Gezeichnet(G)
         Klicke(G, "TK25-Blattschnitte")
-        Assert.True(Dunkel(G) > n)
+        Assert.True(Gezeichnet(G) > n)
 
         ' Zoom: doppelter und halber Maßstab, Einpassen
         Dim Mass As Double = G.OptView.MassY
@@ -228,5 +228,184 @@ Public Class ElnolioFensterTests
             Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg.Guid, Bild.RawFormat.Guid)
             Assert.Equal(G.Pic.Image.Size, Bild.Size)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub IsoAnsichtenNachDerInterpolation()
+        Interpolieren()
+        Dim G As frmViewELNOLIOGrafik = Grafik()
+        ' Isolinien im Abstand 1 über die interpolierten Werte des Gitters, gezeichnet
+        Dim n As Integer = Gezeichnet(G)
+        Klicke(G, "Isolinien")
+        Assert.Equal(1.0, G.Iso.DIsoHoeli)
+        Assert.NotEmpty(G.Iso.IsoLinien)
+        Assert.True(G.Iso.IsoLinien.Cast(Of IsoLib.clsIso2Linie)().All(Function(L) L.H Mod 1 = 0 And L.H > G.Iso.Gitter.HMin And L.H < G.Iso.Gitter.HMax))
+        Assert.True(Gezeichnet(G) > n)
+        For Each Ansicht As String In {"Gitter", "Isolinienwerte", "Interpolationswerte anzeigen", "Vektor", "Umring"}
+            n = Gezeichnet(G)
+            If Ansicht = "Interpolationswerte anzeigen" Then Klicke(G, "Neupunkte")
+            Klicke(G, Ansicht)
+            Assert.True(Gezeichnet(G) > n, Ansicht)
+        Next
+
+        ' Isoflächen mit Legende, Flächenanomalie unter der Maus
+        Klicke(G, "Isoflächen")
+        Assert.True(G.Iso.IsIsoFlaechenComplete)
+        Assert.NotNull(G.PicColors.Image)
+        Dim M As Drawing.Point = Bildpunkt(G, 32515000, 5714000)
+        G.WorkMouseDown(M.X, M.Y, MouseButtons.Right)
+        Dim Wert As String = ""
+        Assert.Equal({"IsoFlaecheninformation"}, MitDialogen(Sub() Klicke(G, "Flächenanomalie"), Pruefe:=Sub(d) Wert = Feld(d, "txtMittelwert").Text))
+        Assert.Equal(G.GetAktFlaeche().Mittelwert, CDbl(Wert), 6)
+
+        ' Isoeinstellungen: Isolinien im Abstand 2
+        Assert.Equal({"Isoeinstellungen"}, MitDialogen(Sub() Klicke(G, "Isoeinstellungen"),
+            Pruefe:=Sub(d)
+                        Feld(d, "txtHoeli").Text = "2"
+                        CType(Feld(d, "cmdOK"), Button).PerformClick()
+                    End Sub))
+        Assert.Equal(2.0, G.Iso.DIsoHoeli)
+        Assert.True(G.Iso.IsoLinien.Cast(Of IsoLib.clsIso2Linie)().All(Function(L) L.H Mod 2 = 0))
+
+        ' 3D-Ansicht der Isoflächen, Schwellwertflächen unter 0
+        Assert.Empty(MitDialogen(Sub() Klicke(G, "3D")))
+        Fenster(Of IsoLib.frmView3D)("3D-Darstellung").Close()
+        Klicke(G, "Schwellwertfläche")
+        Assert.True(G.Iso.IsSchwellFlaechenComplete)
+        Assert.True(G.Iso.IsoFlaechen.AnzSchwellwertflaechen > 0)
+        n = Gezeichnet(G)
+        Klicke(G, "auf Umring begrenzen")
+        Assert.True(Gezeichnet(G) < n)
+
+        ' Isolinien für DigiAtlas: Koordinaten der Linien für einen MULTILINESTRING (UTM ohne Zone)
+        Dim Sql As String = Path.Combine(Verz, "isolinien.txt")
+        Assert.Equal({"Save As"}, MitDialogen(Sub() Klicke(G, "Isolinien für DigiAtlas exportieren"), Pruefe:=Sub(d) Datei(d, Sql)))
+        Dim Linien() As String = File.ReadAllText(Sql).Trim().Split({"),("}, StringSplitOptions.None)
+        Assert.Equal(G.Iso.IsoLinien.Count, Linien.Length)
+        For Each Paar As String In String.Join(", ", Linien).Trim("("c, ")"c).Split({", "}, StringSplitOptions.None)
+            Dim YX() As Double = Array.ConvertAll(Paar.Split(" "c), Function(z) Double.Parse(z, Globalization.CultureInfo.InvariantCulture))
+            Assert.InRange(YX(0), 509000, 521000)
+            Assert.InRange(YX(1), 5710000, 5719000)
+        Next
+
+        ' Geländemodell des Ausschnitts aus der Grafik und des Verfahrens aus dem Menü
+        Assert.Empty(MitDialogen(Sub() Klicke(G, "Geländemodell (Ausschnitt)")))
+        Assert.Empty(MitDialogen(Sub() Frm.menShowGelaendemodell.PerformClick()))
+        For Each Titel As String In {"Geländemodell(Ausschnitt)", "Geländemodell"}
+            Dim Modell As IsoLib.frmView3D = Fenster(Of IsoLib.frmView3D)(Titel)
+            Dim minY, minX, maxY, maxX As Double
+            Assert.True(Modell.GetMinMaxYX(minY, minX, maxY, maxX) > 0, Titel)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub KarteZeigtDasBildDesKartenserversFuerDenAusschnitt()
+        Dim Server As Net.HttpListener = StubServer.StubServer.Start("http://localhost:8792/", "1.0.0.0")
+        Try
+            ' die mitgelieferten Ebenen, auf den Port des Tests umgestellt
+            Assert.Equal(3, gOptPrg.WMSLayers.Count)
+            For Each Ebene As PelroRix.clsWMSLayer In gOptPrg.WMSLayers.Values
+                Ebene.BasisUrl = Ebene.BasisUrl.Replace("localhost:8765", "localhost:8792")
+            Next
+            Dim G As frmViewELNOLIOGrafik = Grafik()
+            Klicke(G, "Karte hinterlegen")
+            Dim Karte As PelroRix.clsWebMap = G.Map
+            Assert.Equal(G.Pic.Image.Size, Karte.ImgKarte.Size)
+            ' Gitterlinie des Servers beim ersten vollen Kilometer des verlangten Ausschnitts
+            ' (Rechtswerte ohne Zone), in der Karte und darunter in der Grafik
+            Dim Linie As Integer = CInt((Math.Ceiling(Karte.Ya / 1000) * 1000 - Karte.Ya) / (Karte.Ye - Karte.Ya) * Karte.Breite)
+            For Each Spalte As Integer In {Linie, Linie + 4}
+                Dim InKarte As Integer = 0, InGrafik As Integer = 0
+                For Zeile As Integer = 0 To Karte.ImgKarte.Height - 1
+                    If Karte.ImgKarte.GetPixel(Spalte, Zeile).R < 128 Then InKarte += 1
+                    If Farbe(G, New Drawing.Point(Spalte, Zeile)) <> Drawing.Color.White.ToArgb() Then InGrafik += 1
+                Next
+                If Spalte = Linie Then
+                    Assert.Equal(Karte.ImgKarte.Height, InKarte)
+                    Assert.True(InGrafik > Karte.ImgKarte.Height * 0.9)
+                Else
+                    Assert.True(InKarte < Karte.ImgKarte.Height * 0.1)
+                End If
+            Next
+        Finally
+            Server.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ProgrammeinstellungenGeltenFuerDasNaechsteVerfahren()
+        Assert.Equal("7", Fenster(Of frmEditPrj)("Verfahrenseinstellungen").ctrlVerw.txtOrdnung.Text)
+        Assert.Equal({"Programmeinstellungen"}, MitDialogen(Sub() Frm.menEditPrg.PerformClick(),
+            Pruefe:=Sub(d)
+                        Dim E As FrmEditPrg = CType(d, FrmEditPrg)
+                        E.ctrlVerw.txtOrdnung.Text = "3"
+                        E.txtEditor.Text = "mousepad"
+                        E.cmdOK.PerformClick()
+                    End Sub))
+        Assert.Equal("3", Ini.Read("ELNOLIO", "Ordnung", "", ""))
+        Assert.Equal("mousepad", Ini.Read("ELNOLIO", "Name Editor", "", ""))
+        Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Path.Combine(Verz, "test.ini"))))
+        Assert.Equal("3", Fenster(Of frmEditPrj)("Verfahrenseinstellungen").ctrlVerw.txtOrdnung.Text)
+    End Sub
+
+    Private Shared Function Baum(ByVal Knoten As TreeNodeCollection) As List(Of String)
+        Dim Texte As New List(Of String)
+        For Each K As TreeNode In Knoten
+            Texte.Add(K.Text)
+            Texte.AddRange(Baum(K.Nodes))
+        Next
+        Return Texte
+    End Function
+
+    <Fact>
+    Public Sub LetzteMeldungenSpeichernUndOeffnen()
+        Assert.Equal({"keine Meldungen vorhanden"}, MitDialogen(Sub() Frm.LetzteMeldungenToolStripMenuItem.PerformClick()))
+        ' ein Verfahren ohne Punktdatei: die Meldungen stehen im Infofenster und bleiben die letzten
+        Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Path.Combine(Verz, "fehlt.ini"))))
+        Fenster(Of PelroRix.frmErrCol)("Infofenster").Close()
+        Frm.LetzteMeldungenToolStripMenuItem.PerformClick()
+        Dim Info As PelroRix.frmErrCol = Fenster(Of PelroRix.frmErrCol)("Infofenster")
+        Dim Meldungen As List(Of String) = Baum(CType(Feld(Info, "mTree"), TreeView).Nodes)
+        Dim Menu As ContextMenuStrip = Feld(Info, "mTree").ContextMenuStrip
+
+        Dim Ablage As String = Path.Combine(Verz, "meldungen.txt")
+        Assert.Equal({"Save As"}, MitDialogen(Sub() Menue(Menu.Items, "Speichern").PerformClick(), Pruefe:=Sub(d) Datei(d, Ablage)))
+        Assert.Contains(Meldungen.Last(), File.ReadAllText(Ablage))
+        Dim Gelesen As New List(Of String)
+        MitDialogen(Sub() Menue(Menu.Items, "Öffnen").PerformClick(),
+            Pruefe:=Sub(d)
+                        Datei(d, Ablage)
+                        If TypeOf d Is PelroRix.frmErrCol Then Gelesen = Baum(CType(Feld(d, "mTree"), TreeView).Nodes)
+                    End Sub)
+        Assert.Equal(Meldungen, Gelesen)
+    End Sub
+
+    <Fact>
+    Public Sub EditorDokumentationUndWebseiteStartenIhreProgramme()
+        ' Der Editor aus den Programmeinstellungen und xdg-open, dem der explorer (stubs/explorer)
+        ' Dokumentation und Webseite übergibt, sind hier Skripte, die ihren Aufruf festhalten
+        Dim Aufrufe As String = Path.Combine(Verz, "aufrufe.txt")
+        For Each Programm As String In {"editor.sh", "xdg-open"}
+            File.WriteAllText(Path.Combine(Verz, Programm), "#!/bin/sh" & vbLf & "echo """ & Programm & " $*"" >> '" & Aufrufe & "'" & vbLf)
+            Process.Start("chmod", "+x " & Path.Combine(Verz, Programm)).WaitForExit()
+        Next
+        gOptPrg.FileEditor = Path.Combine(Verz, "editor.sh")
+        Dim Pfad As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", Verz & ":" & Pfad)
+        Try
+            Frm.menShowFilePrj.PerformClick()
+            Frm.menShowFileIn.PerformClick()
+            Frm.MenDoku.PerformClick()
+            Frm.ELNOLIOImWebToolStripMenuItem.PerformClick()
+            Dim Ende As Date = Now.AddSeconds(10)
+            Do Until (File.Exists(Aufrufe) AndAlso File.ReadAllLines(Aufrufe).Length = 4) Or Now > Ende
+                Threading.Thread.Sleep(50)
+            Loop
+        Finally
+            Environment.SetEnvironmentVariable("PATH", Pfad)
+        End Try
+        Assert.Equal({"editor.sh " & Path.Combine(Verz, "test.ini"), "editor.sh " & Path.Combine(Verz, "test.psi170"),
+                      "xdg-open " & Path.Combine(Application.StartupPath, "ELNOLIODokumentation.pdf"), "xdg-open http://localhost:8765/"},
+                     File.ReadAllLines(Aufrufe).OrderBy(Function(z) z).ToArray())
     End Sub
 End Class

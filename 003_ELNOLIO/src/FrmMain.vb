@@ -1422,9 +1422,10 @@ raus_:
         ' Anzeigen einer Datei mit Editor
         '-------------------------------
         Try
-            ' The editor comes from the program options and gets the file path as its argument.
+            ' The editor comes from the program options and gets the file path as its argument,
+            ' with "/" for the "\" the project paths are joined with (Mono would drop them).
             ' Start failures are shown, not raised.
-            Dim p As Process = Process.Start(gOptPrg.FileEditor, FileToShow)
+            Dim p As Process = Process.Start(gOptPrg.FileEditor, FileToShow.Replace("\", "/"))
         Catch ex As Exception
             MsgBox("Fehler beim Start des Editors '" & gOptPrg.FileEditor & "': " & ex.Message)
         End Try
@@ -1630,7 +1631,8 @@ err_:
 
 
     Private Sub ELNOLIOImWebToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ELNOLIOImWebToolStripMenuItem.Click
-        Process.Start(Versionen.Webseite)
+        ' explorer opens the address in the browser; Mono 6 no longer hands addresses to a browser itself
+        Process.Start("explorer", Versionen.Webseite)
     End Sub
 
     Private Sub AufNeueVersionPrüfenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AufNeueVersionPrüfenToolStripMenuItem.Click

@@ -6,7 +6,7 @@
 ' GET /version answers the version given on the command line (default 1.0.0.0) as plain text.
 ' A WMS GetMap request (REQUEST=GetMap, BBOX=ya,xa,ye,xe, WIDTH, HEIGHT, under any path) answers a
 ' PNG of WIDTH x HEIGHT pixels that it draws as the map: white, with the grid lines of the
-' requested extent every power of ten that gives about ten lines across its larger side.
+' requested extent every power of ten nearest to a tenth of its larger side.
 Imports System.Drawing
 Imports System.Globalization
 Imports System.IO
@@ -67,7 +67,7 @@ Public Module StubServer
     ''' </summary>
     Private Function Karte(ByVal Bbox As String, ByVal Breite As Integer, ByVal Hoehe As Integer) As Byte()
         Dim b() As Double = Array.ConvertAll(Bbox.Split(","c), Function(s) Double.Parse(s, CultureInfo.InvariantCulture))
-        Dim Abstand As Double = 10 ^ Math.Floor(Math.Log10(Math.Max(b(2) - b(0), b(3) - b(1)) / 10))
+        Dim Abstand As Double = 10 ^ Math.Round(Math.Log10(Math.Max(b(2) - b(0), b(3) - b(1)) / 10))
         Using Bild As New Bitmap(Breite, Hoehe), g As Graphics = Graphics.FromImage(Bild), Speicher As New MemoryStream
             g.Clear(Color.White)
             For y As Double = Math.Ceiling(b(0) / Abstand) * Abstand To b(2) Step Abstand
