@@ -221,6 +221,12 @@ Public Class ElnolioFensterTests
                                                                                                                 End Sub))
         Assert.Equal(25000, G.OptPrint.MassYWert)
 
+        ' Druckvorschau: nach der Wahl des Druckers die gezeichnete Seite, geschlossen ohne Druck
+        Dim Seiten As Integer = 0
+        AddHandler G.PrintDoc.PrintPage, Sub(s, e) Seiten += 1
+        Assert.Equal({"Print", ""}, MitDialogen(Sub() Klicke(G, "Druckvorschau"), Pruefe:=Sub(d) If TypeOf d Is PrintPreviewDialog Then d.Close()))
+        Assert.True(Seiten > 0)
+
         ' Grafik speichern: JPEG in Größe des Bildes
         Dim Jpeg As String = Path.Combine(Verz, "grafik.jpg")
         Assert.Equal({"Save As"}, MitDialogen(Sub() Klicke(G, "Grafik speichern"), Pruefe:=Sub(d) Datei(d, Jpeg)))
@@ -327,6 +333,14 @@ Public Class ElnolioFensterTests
                     Assert.True(InKarte < Karte.ImgKarte.Height * 0.1)
                 End If
             Next
+            ' Drucken mit Karte: die Karte kommt in Kacheln für die Auflösung des Druckers, ihr
+            ' Fortschrittsfenster schließt sich selbst
+            Assert.Equal({"Print", "Kartendownload"}, MitDialogen(Sub() Klicke(G, "Drucken"),
+                Pruefe:=Sub(d)
+                            Do While TypeOf d Is PelroRix.frmControlWebMaps AndAlso d.Visible
+                                Application.DoEvents()
+                            Loop
+                        End Sub))
         Finally
             Server.Close()
         End Try

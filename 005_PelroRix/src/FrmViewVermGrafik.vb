@@ -1454,7 +1454,7 @@ Public Class FrmViewVermGrafik
     Private Sub PrintDoc_QueryPageSettings(ByVal sender As Object, _
                                            ByVal e As System.Drawing.Printing.QueryPageSettingsEventArgs) _
                                            Handles PrintDoc.QueryPageSettings
-        e.PageSettings.PrinterSettings.CreateMeasurementGraphics.PageUnit = GraphicsUnit.Millimeter
+        ' nothing to set: the unit of a new measurement graphics never reached the page, and Mono throws in CreateMeasurementGraphics
     End Sub
 
     Public Sub IniGrafikdruck(optView As clsOptGrafik, optPrint As clsOptGrafik)
