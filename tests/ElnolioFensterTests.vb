@@ -392,6 +392,7 @@ Public Class ElnolioFensterTests
                         If TypeOf d Is PelroRix.frmErrCol Then Gelesen = Baum(CType(Feld(d, "mTree"), TreeView).Nodes)
                     End Sub)
         Assert.Equal(Meldungen, Gelesen)
+        Info.Close()
     End Sub
 
     <Fact>
