@@ -3,7 +3,7 @@ Imports System.Reflection
 ''' <summary>
 ''' Für Aufrufe, bei denen das Programm modale Dialoge zeigt: jeder Dialog, der sich währenddessen
 ''' öffnet, wird mit seinem Text (bei einer Meldung dem Meldungstext) festgehalten, auf Wunsch
-''' geprüft und mit Antwort geschlossen.
+''' geprüft und mit Antwort geschlossen, wenn Pruefe ihn nicht selbst beantwortet hat.
 ''' </summary>
 Friend Module Dialoge
     Public Function MitDialogen(ByVal Aktion As Action, Optional ByVal Antwort As DialogResult = DialogResult.OK, Optional ByVal Pruefe As Action(Of Form) = Nothing) As List(Of String)

@@ -116,7 +116,7 @@ Public Class ElnolioFensterTests
         Assert.Equal({"5.000", "-3.000", "12.000", "8.000", "1.500"}, Spalte(L, "Schwereanomalie"))
         Assert.Equal("5", L.txtAnzPunkte.Text)
 
-        Ereignis(L.viewPunkte, "OnColumnClick", New ColumnClickEventArgs(Array.IndexOf(L.viewPunkte.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.Text).ToArray(), "Schwereanomalie")))
+        Ereignis(L.viewPunkte, "OnColumnClick", New ColumnClickEventArgs(L.viewPunkte.Columns.Cast(Of ColumnHeader)().First(Function(c) c.Text = "Schwereanomalie").Index))
         Assert.Equal({"4807000002", "4807000005", "4807000001", "4807000004", "4807000003"}, Spalte(L, "PKZ"))
 
         ' Doppelklick: das Fenster des Punktes
