@@ -690,6 +690,9 @@ Public Class ClsELNOLIODoc
         ' project files are no longer found and defaults apply.
         ParaName = "Name PunktdateiIn"
         retLong = WritePrivateProfileString(UeberschriftIniString, ParaName, ParaValue, pfad)
+        ParaValue = GetShortFile(mFileLINIV, PathPrj)
+        ParaName = "Name LINIVPunktDatei"
+        retLong = WritePrivateProfileString(UeberschriftIniString, ParaName, ParaValue, pfad)
 
         ParaName = "Version"
         ParaValue = VERSION_PRJFILEINTERPOL

@@ -82,7 +82,7 @@ Public Class FrmMain
         Call PrgAktView()
 
         If mFilename <> "" Then
-            Call PrjOpenNeu(mFilename)
+            Call PrjOpenNeu(Path.GetFullPath(mFilename))
         End If
 
         ' The version is appended after the open, so it follows the title set by PrgAktView.
@@ -1115,6 +1115,7 @@ raus_:
 
         Dim rErr As clsErrCol
 
+        mAktPrj.Interpol = Nothing
         rErr = mAktPrj.OpenFiles()
 
         If Not rErr Is Nothing Then

@@ -594,7 +594,7 @@ WriteEnde:
             Me.Add(aktPunkt.PKZ, aktPunkt)
             If Not mText Is Nothing Then
                 If mIdxZeile99 >= 0 Then
-                    mText.Insert(mIdxZeile99, strNeueZeile)
+                    mText.Insert(mIdxZeile99 + j, strNeueZeile)
                     aktPunkt.IdxZeile = mIdxZeile99 + j
                 Else
                     mText.Add(strNeueZeile)
