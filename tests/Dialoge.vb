@@ -11,7 +11,8 @@ Friend Module Dialoge
         Dim Uhr As New Timer With {.Interval = 50}
         AddHandler Uhr.Tick, Sub()
                                  For Each Frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                     If Frm.Modal AndAlso Frm.Visible Then
+                                     ' Fortschrittsfenster schließen sich selbst, wenn ihre Rechnung fertig ist
+                                     If Frm.Modal AndAlso Frm.Visible AndAlso Not TypeOf Frm Is IsoLib.frmControlInterpol AndAlso Not TypeOf Frm Is IsoLib.frmControlMQIni Then
                                          Dim Feld As FieldInfo = Frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                                          Texte.Add(If(Feld Is Nothing, Frm.Text, CStr(Feld.GetValue(Frm))))
                                          If Pruefe IsNot Nothing Then Pruefe(Frm)
