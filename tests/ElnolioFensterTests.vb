@@ -3,8 +3,8 @@ Imports System.Reflection
 Imports ELNOLIO
 
 ''' <summary>
-''' Die Fenster von ELNOLIO auf dem kleinen Verfahren data/elnolio (Kopie in einem eigenen Ordner),
-''' geladen wie im Programm mit FrmMain.PrjOpenNeu.
+''' Die Fenster von ELNOLIO auf dem kleinen Verfahren data/elnolio/fenster.ini (fünf Stützpunkte, zwei
+''' Neupunkte; Kopie in einem eigenen Ordner), geladen wie im Programm mit FrmMain.PrjOpenNeu.
 ''' </summary>
 Public Class ElnolioFensterTests
     Implements IDisposable
@@ -19,7 +19,7 @@ Public Class ElnolioFensterTests
             File.Copy(Datei, Path.Combine(Verz, Path.GetFileName(Datei)))
         Next
         MitDialogen(Sub() Frm.Show())
-        Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Path.Combine(Verz, "test.ini"))))
+        Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Path.Combine(Verz, "fenster.ini"))))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -62,14 +62,9 @@ Public Class ElnolioFensterTests
         End If
     End Sub
 
-    ''' <summary>Interpolation über das Menü; ihr Fortschrittsfenster schließt sich selbst.</summary>
+    ''' <summary>Interpolation über das Menü.</summary>
     Private Sub Interpolieren()
-        Assert.Contains("Interpolation erfolgreich beendet", MitDialogen(Sub() Frm.menInterpolation.PerformClick(),
-            Pruefe:=Sub(d)
-                        Do While TypeOf d Is IsoLib.frmControlInterpol AndAlso d.Visible
-                            Application.DoEvents()
-                        Loop
-                    End Sub))
+        Assert.Equal({"Interpolation erfolgreich beendet"}, MitDialogen(Sub() Frm.menInterpolation.PerformClick()))
     End Sub
 
     Private Function Grafik() As frmViewELNOLIOGrafik
@@ -333,14 +328,8 @@ Public Class ElnolioFensterTests
                     Assert.True(InKarte < Karte.ImgKarte.Height * 0.1)
                 End If
             Next
-            ' Drucken mit Karte: die Karte kommt in Kacheln für die Auflösung des Druckers, ihr
-            ' Fortschrittsfenster schließt sich selbst
-            Assert.Equal({"Print", "Kartendownload"}, MitDialogen(Sub() Klicke(G, "Drucken"),
-                Pruefe:=Sub(d)
-                            Do While TypeOf d Is PelroRix.frmControlWebMaps AndAlso d.Visible
-                                Application.DoEvents()
-                            Loop
-                        End Sub))
+            ' Drucken mit Karte: die Karte kommt in Kacheln für die Auflösung des Druckers
+            Assert.Equal({"Print"}, MitDialogen(Sub() Klicke(G, "Drucken")))
         Finally
             Server.Close()
         End Try
@@ -358,7 +347,7 @@ Public Class ElnolioFensterTests
                     End Sub))
         Assert.Equal("3", Ini.Read("ELNOLIO", "Ordnung", "", ""))
         Assert.Equal("mousepad", Ini.Read("ELNOLIO", "Name Editor", "", ""))
-        Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Path.Combine(Verz, "test.ini"))))
+        Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Path.Combine(Verz, "fenster.ini"))))
         Assert.Equal("3", Fenster(Of frmEditPrj)("Verfahrenseinstellungen").ctrlVerw.txtOrdnung.Text)
     End Sub
 
@@ -419,7 +408,7 @@ Public Class ElnolioFensterTests
         Finally
             Environment.SetEnvironmentVariable("PATH", Pfad)
         End Try
-        Assert.Equal({"editor.sh " & Path.Combine(Verz, "test.ini"), "editor.sh " & Path.Combine(Verz, "test.psi170"),
+        Assert.Equal({"editor.sh " & Path.Combine(Verz, "fenster.ini"), "editor.sh " & Path.Combine(Verz, "fenster.psi170"),
                       "xdg-open " & Path.Combine(Application.StartupPath, "ELNOLIODokumentation.pdf"), "xdg-open http://localhost:8765/"},
                      File.ReadAllLines(Aufrufe).OrderBy(Function(z) z).ToArray())
     End Sub
