@@ -31,10 +31,6 @@ Public Class ElnolioFensterTests
         Directory.Delete(Verz, True)
     End Sub
 
-    Private Shared Function Feld(ByVal Frm As Control, ByVal Name As String) As Control
-        Return Frm.Controls.Find(Name, True)(0)
-    End Function
-
     Private Shared Function Menue(ByVal Items As ToolStripItemCollection, ByVal Text As String) As ToolStripMenuItem
         For Each Item As ToolStripMenuItem In Items.OfType(Of ToolStripMenuItem)()
             If Item.Text = Text Then Return Item

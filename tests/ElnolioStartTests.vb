@@ -6,10 +6,6 @@ Imports ELNOLIO
 ''' </summary>
 Public Class ElnolioStartTests
 
-    Private Shared Function Feld(ByVal Frm As Form, ByVal Name As String) As Control
-        Return Frm.Controls.Find(Name, True)(0)
-    End Function
-
     <Fact>
     Public Sub HauptfensterStartetMitVersionUndInfo()
         Using Frm As New FrmMain

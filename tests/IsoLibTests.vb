@@ -7,10 +7,6 @@ Imports IsoLib
 ''' </summary>
 Public Class IsoLibTests
 
-    Private Shared Function Daten(Name As String) As String
-        Return Path.Combine(Path.GetDirectoryName(GetType(IsoLibTests).Assembly.Location), "data", Name)
-    End Function
-
     Private Shared Function Punkt(Punkte As clsInterPunkte, PKZ As String) As clsInterPunkt
         Return CType(Punkte.Item(PKZ), clsInterPunkt)
     End Function

@@ -8,10 +8,6 @@ Imports NivDatenLib
 ''' </summary>
 Public Class NivDatenLibTests
 
-    Private Shared Function Daten(ByVal Name As String) As String
-        Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", Name)
-    End Function
-
     <Fact>
     Public Sub PunktdateiV2AktualisierenUndBlockZurueckschreiben()
         ' wie ClsELNOLIODoc.AktLINIVPktDatei: ReadBlock, ReadFromFile, AktDaten, SaveBlockFile

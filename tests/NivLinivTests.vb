@@ -12,10 +12,6 @@ Imports NivDatenLib
 ''' </summary>
 Public Class NivLinivTests
 
-    Private Shared Function Daten(ByVal Name As String) As String
-        Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", Name)
-    End Function
-
     Private Shared Function PKZ(ByVal Nr As Integer) As String
         Return "35129" & Nr.ToString("00000")
     End Function

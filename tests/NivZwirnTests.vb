@@ -12,10 +12,6 @@ Imports NivDatenLib
 ''' </summary>
 Public Class NivZwirnTests
 
-    Private Shared Function Daten(ByVal Name As String) As String
-        Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", Name)
-    End Function
-
     Private Shared Function Lesen() As clsZWIRNStrecken
         Dim Strecken As New clsZWIRNStrecken
         Assert.Null(Strecken.ReadFromFile(Daten("zwirn.dat")))

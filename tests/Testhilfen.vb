@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
@@ -5,7 +6,7 @@ Imports System.Reflection
 ''' öffnet, wird mit seinem Text (bei einer Meldung dem Meldungstext) festgehalten, auf Wunsch
 ''' geprüft und mit Antwort geschlossen, wenn Pruefe ihn nicht selbst beantwortet hat.
 ''' </summary>
-Friend Module Dialoge
+Friend Module Testhilfen
     Public Function MitDialogen(ByVal Aktion As Action, Optional ByVal Antwort As DialogResult = DialogResult.OK, Optional ByVal Pruefe As Action(Of Form) = Nothing) As List(Of String)
         Dim Texte As New List(Of String)
         Dim Uhr As New Timer With {.Interval = 50}
@@ -27,5 +28,15 @@ Friend Module Dialoge
             Uhr.Dispose()
         End Try
         Return Texte
+    End Function
+
+    ''' <summary>Pfad einer Testdatei unter data/ neben der Testassembly.</summary>
+    Public Function Daten(ByVal Name As String) As String
+        Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", Name)
+    End Function
+
+    ''' <summary>Das Steuerelement Name irgendwo in Frm.</summary>
+    Public Function Feld(ByVal Frm As Control, ByVal Name As String) As Control
+        Return Frm.Controls.Find(Name, True)(0)
     End Function
 End Module
