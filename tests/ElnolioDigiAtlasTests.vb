@@ -76,7 +76,7 @@ Public Class ElnolioDigiAtlasTests
                                                    Sub(d)
                                                        Dialoge.Add(d)
                                                        If Meldung IsNot Nothing AndAlso TypeOf d Is PelroRix.frmErrCol Then
-                                                           Dim Knoten As TreeNode = CType(d.Controls.Find("mTree", True)(0), TreeView).Nodes(0)
+                                                           Dim Knoten As TreeNode = CType(Feld(d, "mTree"), TreeView).Nodes(0)
                                                            Meldung.Add(Knoten.Text)
                                                            Meldung.Add(Knoten.Nodes(0).Text)
                                                        End If

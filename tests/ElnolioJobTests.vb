@@ -226,7 +226,7 @@ Public Class ElnolioJobTests
         Using Frm As FrmMain = Hauptfenster()
             Assert.Equal({"", "Koeffizentendatei wurde erstellt"},
                          MitDialogen(Sub() Frm.menCreateKoeffFile.PerformClick(),
-                                     Pruefe:=Sub(d) If TypeOf d Is PelroRix.frmFileToFile Then d.Controls.Find("txtFileIn", True)(0).Text = Datei("stuetz.psi170")))
+                                     Pruefe:=Sub(d) If TypeOf d Is PelroRix.frmFileToFile Then Feld(d, "txtFileIn").Text = Datei("stuetz.psi170")))
             Dim Koeff() As String = File.ReadAllLines(Datei("stuetz.koeff"))
             Assert.Equal({"Interpolation-Punktdateiformat 20151110", "LAGE ETRS89", "HÖHE DHHN92", "SCHWERE DHSN96"}, Koeff.Take(4))
             Assert.Equal(12, Koeff.Length)
@@ -245,7 +245,7 @@ Public Class ElnolioJobTests
         Using Frm As FrmMain = Hauptfenster()
             Assert.Equal({"", "Punktdatei mit Anomalien wurde erstellt"},
                          MitDialogen(Sub() Frm.menCreateFileAno.PerformClick(),
-                                     Pruefe:=Sub(d) If TypeOf d Is PelroRix.frmFileToFile Then d.Controls.Find("txtFileIn", True)(0).Text = Datei("stuetz.psi170")))
+                                     Pruefe:=Sub(d) If TypeOf d Is PelroRix.frmFileToFile Then Feld(d, "txtFileIn").Text = Datei("stuetz.psi170")))
             Frm.Close()
         End Using
         ' PKZ Rechtswert Hochwert Anomalie
@@ -263,7 +263,7 @@ Public Class ElnolioJobTests
         Using Frm As FrmMain = Hauptfenster()
             Assert.Equal({"", "LINIV-Punktdatei wurde erstellt"},
                          MitDialogen(Sub() Frm.menCreateLINIVFile.PerformClick(),
-                                     Pruefe:=Sub(d) If TypeOf d Is PelroRix.frmFileToFile Then d.Controls.Find("txtFileIn", True)(0).Text = Datei("test.swe")))
+                                     Pruefe:=Sub(d) If TypeOf d Is PelroRix.frmFileToFile Then Feld(d, "txtFileIn").Text = Datei("test.swe")))
             Frm.Close()
         End Using
         Assert.Equal({"LINIV-Punktdateiformat 20080901", "LAGE ETRS89", "HÖHE DHHN92", "SCHWERE DHSN96",

@@ -175,11 +175,11 @@ Public Class NivLinivTests
     End Sub
 
     Private Shared Function Liste(ByVal Frm As Form, ByVal Name As String) As ListView
-        Return CType(Frm.Controls.Find(Name, True)(0), ListView)
+        Return CType(Testhilfen.Feld(Frm, Name), ListView)
     End Function
 
     Private Shared Function Feld(ByVal Frm As Form, ByVal Name As String) As String
-        Return Frm.Controls.Find(Name, True)(0).Text
+        Return Testhilfen.Feld(Frm, Name).Text
     End Function
 
     <Fact>
@@ -236,7 +236,7 @@ Public Class NivLinivTests
             Assert.Equal(PelroRix.Format2(Abschnitt.GetDh(), "##0.0000"), Feld(FrmA, "txtDH"))
 
             ' Knotenpunkte -> Knoten 101 mit seinen drei Verbindungen
-            CType(Frm.Controls.Find("cmdKnoten", True)(0), Button).PerformClick()
+            CType(Testhilfen.Feld(Frm, "cmdKnoten"), Button).PerformClick()
             Dim FrmK As Form = Frm.OwnedForms.Single(Function(f) TypeOf f Is frmViewKnotenpunkte)
             Assert.Equal(4, Liste(FrmK, "viewAbschnitte").Items.Count)
             Doppelklick(FrmK, "viewAbschnitte", 0)
@@ -245,10 +245,10 @@ Public Class NivLinivTests
             Assert.Equal(3, Liste(FrmK1, "viewAbschnitte").Items.Count)
 
             ' Linienabschnitte und LINIV-Punkte
-            CType(Frm.Controls.Find("cmdAbschnitte", True)(0), Button).PerformClick()
+            CType(Testhilfen.Feld(Frm, "cmdAbschnitte"), Button).PerformClick()
             Dim FrmL As Form = Frm.OwnedForms.Single(Function(f) TypeOf f Is frmViewLinienabschnitte)
             Assert.Equal(6, Liste(FrmL, "viewAbschnitte").Items.Count)
-            CType(Frm.Controls.Find("cmdPunkte", True)(0), Button).PerformClick()
+            CType(Testhilfen.Feld(Frm, "cmdPunkte"), Button).PerformClick()
             Dim FrmP As Form = Frm.OwnedForms.Single(Function(f) TypeOf f Is frmViewLINIVPunkte)
             Assert.Equal(5, Liste(FrmP, "viewPunkte").Items.Count)
             Schliessen(Frm)

@@ -143,7 +143,7 @@ Public Class NivZwirnTests
         Using Frm As New frmViewZWIRNStrecken
             Frm.Strecken = Strecken
             Frm.Show()
-            Dim Liste As ListView = Frm.Controls.Find("viewStrecken", True)(0)
+            Dim Liste As ListView = Feld(Frm, "viewStrecken")
             Assert.Equal(4, Liste.Items.Count)
             Assert.Equal("3512900126/1", Liste.Items(1).SubItems(3).Text)
             Assert.Equal("2", Liste.Items(1).SubItems(5).Text)
@@ -152,14 +152,13 @@ Public Class NivZwirnTests
         Using Frm As New frmViewZWIRNStrecke
             Frm.Strecken = Strecken
             Frm.Show()
-            Dim Feld = Function(Name As String) Frm.Controls.Find(Name, True)(0)
-            Assert.Equal("35129001251", Feld("txtAP").Text)
-            Assert.Equal("110010", Feld("txtLinieS").Text)
-            Assert.Equal(2, CType(Feld("viewAufst"), ListView).Items.Count)
-            Assert.Equal("123460", CType(Feld("viewAufst"), ListView).Items(0).SubItems(5).Text)
-            CType(Feld("cmdNext"), Button).PerformClick()
-            Assert.Equal("2", Feld("txtNrStrecke").Text)
-            Assert.Equal("35129001261", Feld("txtAP").Text)
+            Assert.Equal("35129001251", Feld(Frm, "txtAP").Text)
+            Assert.Equal("110010", Feld(Frm, "txtLinieS").Text)
+            Assert.Equal(2, CType(Feld(Frm, "viewAufst"), ListView).Items.Count)
+            Assert.Equal("123460", CType(Feld(Frm, "viewAufst"), ListView).Items(0).SubItems(5).Text)
+            CType(Feld(Frm, "cmdNext"), Button).PerformClick()
+            Assert.Equal("2", Feld(Frm, "txtNrStrecke").Text)
+            Assert.Equal("35129001261", Feld(Frm, "txtAP").Text)
             Frm.Close()
         End Using
     End Sub
@@ -171,7 +170,7 @@ Public Class NivZwirnTests
         Using Frm As New frmViewZWIRNHRStrecken
             Frm.HRStrecken = HR
             Frm.Show()
-            Dim Liste As ListView = Frm.Controls.Find("viewStrecken", True)(0)
+            Dim Liste As ListView = Feld(Frm, "viewStrecken")
             Assert.Equal(2, Liste.Items.Count)
             Assert.Equal("3512900126/1", Liste.Items(1).SubItems(2).Text)
             Assert.Equal("ja", Liste.Items(1).SubItems(4).Text)
@@ -180,10 +179,9 @@ Public Class NivZwirnTests
         Using Frm As New frmViewZWIRNHRStrecke
             Frm.Strecke = HR(0)
             Frm.Show()
-            Dim Feld = Function(Name As String) Frm.Controls.Find(Name, True)(0)
-            Assert.Equal("-0.01537", Feld("txtDh").Text)
-            Assert.Equal("110", Feld("txtWeg").Text)
-            Assert.True(Feld("cmdRueck").Enabled)
+            Assert.Equal("-0.01537", Feld(Frm, "txtDh").Text)
+            Assert.Equal("110", Feld(Frm, "txtWeg").Text)
+            Assert.True(Feld(Frm, "cmdRueck").Enabled)
             Frm.Close()
         End Using
     End Sub

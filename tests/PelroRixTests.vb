@@ -38,21 +38,12 @@ Public Class PelroRixTests
 
     <Fact>
     Public Sub ShowErrColZeigtDenBaum()
-        ' ShowErrCol öffnet frmErrCol modal; ein Timer liest den Baum und schließt das Fenster.
         Dim knoten As New List(Of String)
-        Dim uhr As New Timer With {.Interval = 100}
-        AddHandler uhr.Tick,
-            Sub()
-                Dim frm As Form = Application.OpenForms.OfType(Of PelroRix.frmErrCol)().FirstOrDefault()
-                If frm Is Nothing Then Return
-                uhr.Stop()
-                Dim baum As TreeView = CType(frm.Controls.Find("mTree", True)(0), TreeView)
-                If baum.Visible Then SammleKnoten(baum.Nodes, "", knoten)
-                frm.Close()
-            End Sub
-        uhr.Start()
-        Assert.False(PelroRix.modFB712EngTools.ShowErrCol(Beispielbaum()))
-        uhr.Dispose()
+        Dim Ergebnis As Boolean = True
+        Assert.Single(MitDialogen(Sub() Ergebnis = PelroRix.modFB712EngTools.ShowErrCol(Beispielbaum()),
+                                  Antwort:=DialogResult.Cancel,
+                                  Pruefe:=Sub(d) SammleKnoten(CType(Feld(d, "mTree"), TreeView).Nodes, "", knoten)))
+        Assert.False(Ergebnis)
         Assert.Equal({"Fehler beim Lesen des Verfahren: test",
                       "-Fehler beim Lesen der Datei test.p170",
                       "--Zeile 3: Koordinaten fehlen",
