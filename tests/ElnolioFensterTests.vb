@@ -82,7 +82,7 @@ Public Class ElnolioFensterTests
     End Function
 
     ''' <summary>Zahl der nicht weißen Bildpunkte (jeder zweite in beiden Richtungen) der Grafik.</summary>
-    Private Shared Function Gezeichnet(ByVal G As frmViewELNOLIOGrafik) As Integer
+    Private Shared Function Gezeichnet(ByVal G As PelroRix.FrmViewVermGrafik) As Integer
         Dim Bild As Drawing.Bitmap = CType(G.Pic.Image, Drawing.Bitmap)
         Dim n As Integer = 0
         For i As Integer = 0 To Bild.Width - 1 Step 2
@@ -293,6 +293,29 @@ Public Class ElnolioFensterTests
             Dim minY, minX, maxY, maxX As Double
             Assert.True(Modell.GetMinMaxYX(minY, minX, maxY, maxX) > 0, Titel)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub DreiDAusDerMaximiertenGrafik()
+        Interpolieren()
+        Dim G As frmViewELNOLIOGrafik = Grafik()
+        G.WindowState = FormWindowState.Maximized
+        Klicke(G, "Isoflächen")
+        Assert.Empty(MitDialogen(Sub() Klicke(G, "3D")))
+        Dim Modell As IsoLib.frmView3D = Fenster(Of IsoLib.frmView3D)("3D-Darstellung")
+        Assert.True(Gezeichnet(Modell) > 0)
+        Modell.Close()
+    End Sub
+
+    <Fact>
+    Public Sub GrafikMitGespeichertenIsolinienOhneIsodatei()
+        Dim Ini As String = Path.Combine(Verz, "isolinien.ini")
+        File.WriteAllText(Ini, File.ReadAllText(Path.Combine(Verz, "fenster.ini")).Replace("ViewsIso=131072", "ViewsIso=131088"))
+        Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Ini)))
+        Interpolieren()
+        Dim G As frmViewELNOLIOGrafik = Grafik()
+        Assert.True(G.Iso.IsIsolinienComplete)
+        Assert.True(Menue(G.ConMen1.Items, "Isolinien").Checked)
     End Sub
 
     <Fact>

@@ -475,6 +475,9 @@ Public Class frmView3D
     End Sub
 
     Public Overrides Sub AktView()
+        ' A resize while the window opens maximized comes before IniFrm. The patches and the legend
+        ' have no brushes yet, and IniFrm draws the view once it has attached them.
+        If ColBrushes.Count = 0 Then Exit Sub
         MyBase.AktView()
         Dim g As Graphics
 

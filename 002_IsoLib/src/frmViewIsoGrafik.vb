@@ -412,10 +412,11 @@ Public Class frmViewIsoGrafik
         MyBase.MakeAfterConnectPrj()
 
         ' Any exception in these blocks leaves the defaults in place, so the window still opens.
+        ' The views read here are followed up in Load, once the interpolation is set below and
+        ' the caller has handed in the iso and its intervals.
         If Not Prj Is Nothing Then
             Try
                 mViewsIso = Prj.ViewsIso
-                DoAfterSetViewsIso()
             Catch
 
             End Try
@@ -1820,6 +1821,11 @@ Fehler:
                     End If
                 End If
             End If
+            Try
+                DoAfterSetViewsIso()
+            Catch
+
+            End Try
         End If
 
     End Sub
@@ -1884,7 +1890,8 @@ Fehler:
     Private Sub DoAfterSetViewsIso()
         Dim rc As Boolean
         If (mViewsIso And VIEWISO_SP) = VIEWISO_SP Then
-            ' Only these three flags are followed up after loading the project's view settings.
+            ' The points, the boundary and the iso views are followed up after loading the
+            ' project's view settings; the iso views are built as when they are switched on.
             rc = DoAfterChangeViewIso(VIEWISO_SP, True)
             menViewSP.Checked = rc
         End If
@@ -1897,6 +1904,26 @@ Fehler:
         If (mViewsIso And VIEWISO_INUMRING) = VIEWISO_INUMRING Then
             rc = DoAfterChangeViewIso(VIEWISO_INUMRING, True)
             menViewInUmring.Checked = rc
+        End If
+
+        If (mViewsIso And VIEWISO_ISOLINIEN) = VIEWISO_ISOLINIEN Then
+            rc = DoAfterChangeViewIso(VIEWISO_ISOLINIEN, True)
+            menViewIsoLinien.Checked = rc
+        End If
+
+        If (mViewsIso And VIEWISO_ISOGITTER) = VIEWISO_ISOGITTER Then
+            rc = DoAfterChangeViewIso(VIEWISO_ISOGITTER, True)
+            menViewIsoGitter.Checked = rc
+        End If
+
+        If (mViewsIso And VIEWISO_ISOFLAECHEN) = VIEWISO_ISOFLAECHEN Then
+            rc = DoAfterChangeViewIso(VIEWISO_ISOFLAECHEN, True)
+            menViewIsoFlaechen.Checked = rc
+        End If
+
+        If (mViewsIso And VIEWISO_SCHWELLWERTFLAECHE) = VIEWISO_SCHWELLWERTFLAECHE Then
+            rc = DoAfterChangeViewIso(VIEWISO_SCHWELLWERTFLAECHE, True)
+            menViewIsoSchwellwertFlaeche.Checked = rc
         End If
 
     End Sub
