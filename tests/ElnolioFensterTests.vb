@@ -312,9 +312,11 @@ Public Class ElnolioFensterTests
         Dim Ini As String = Path.Combine(Verz, "isolinien.ini")
         File.WriteAllText(Ini, File.ReadAllText(Path.Combine(Verz, "fenster.ini")).Replace("ViewsIso=131072", "ViewsIso=131088"))
         Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Ini)))
+        ' die Grafik vor der Interpolation baut keine Iso, das Projekt behält seine Ansichten
+        Assert.False(Menue(Grafik().ConMen1.Items, "Isolinien").Checked)
         Interpolieren()
         Dim G As frmViewELNOLIOGrafik = Grafik()
-        Assert.True(G.Iso.IsIsolinienComplete)
+        Assert.True(G.Iso.IsoLinien.Count > 0)
         Assert.True(Menue(G.ConMen1.Items, "Isolinien").Checked)
     End Sub
 

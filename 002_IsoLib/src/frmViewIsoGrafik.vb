@@ -1906,6 +1906,12 @@ Fehler:
             menViewInUmring.Checked = rc
         End If
 
+        ' Without an interpolation no iso is built and the iso views stay off in this window, as
+        ' in its context menu. The project keeps them for a graphic opened after the interpolation.
+        If mInterpol Is Nothing Then
+            mViewsIso = mViewsIso And Not (VIEWISO_ISOLINIEN Or VIEWISO_ISOGITTER Or VIEWISO_ISOFLAECHEN Or VIEWISO_SCHWELLWERTFLAECHE)
+        End If
+
         If (mViewsIso And VIEWISO_ISOLINIEN) = VIEWISO_ISOLINIEN Then
             rc = DoAfterChangeViewIso(VIEWISO_ISOLINIEN, True)
             menViewIsoLinien.Checked = rc
