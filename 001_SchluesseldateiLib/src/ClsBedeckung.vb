@@ -51,6 +51,7 @@ Public Class ClsBedeckung
             con.Open()
         End If
 
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = ""
             ' A Nothing argument throws here and is returned as -1.
@@ -67,7 +68,7 @@ Public Class ClsBedeckung
             If bezeichnung.Length > 0 Then
                 cmd.Parameters.AddWithValue("?", bezeichnung)
             End If
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            dr = cmd.ExecuteReader
 
             Do While dr.Read
                 Dim obj As New ClsBedeckung(con) With {.Nummer = dr("nummer"), .Bezeichnung = dr("bezeichnung").ToString}
@@ -78,6 +79,7 @@ Public Class ClsBedeckung
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -117,15 +119,18 @@ Public Class ClsBedeckung
         Try
             Dim sql As String = "SELECT * FROM tabBedeckung WHERE nummer=" & schluessel
             Dim dr As OleDbDataReader = Nothing
-            If Read(sql, dr) = 0 Then
+            Dim rc As Integer = Read(sql, dr)
+            If rc = 0 Then
                 ' This moves to the first row. Further rows with the same number are ignored.
                 dr.Read()
                 Nummer = dr("nummer")
                 Bezeichnung = dr("bezeichnung").ToString
             Else
-                dr.Close()
-                dr.Dispose()
-                Return -2
+                If dr IsNot Nothing Then
+                    dr.Close()
+                    dr.Dispose()
+                End If
+                Return rc
             End If
 
             dr.Close()
@@ -147,6 +152,7 @@ Public Class ClsBedeckung
                 ' This keeps the trimmed argument rather than the stored column value.
                 _bezeichnung = bezeichnung
             Else
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2
