@@ -107,6 +107,7 @@ Public Class ClsBeobachter
     ''' </summary>
     Public Function List(Optional bezeichnung As String = "", Optional nr_vermessungsstelle As Integer = -1) As Integer
         If con.State <> ConnectionState.Open Then con.Open()
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = "SELECT * FROM tabBeobachter"
             If bezeichnung.Trim.Length > 0 Then
@@ -126,7 +127,7 @@ Public Class ClsBeobachter
             ' The placeholder exists only when a name filter was built, so the parameter is added
             ' under the same condition. The value is lower-cased but not trimmed.
             If bezeichnung.Trim.Length > 0 Then cmd.Parameters.AddWithValue("?", bezeichnung.ToLower)
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            dr = cmd.ExecuteReader
             Do While dr.Read()
                 ' Only nummer and bezeichnung are filled. The office of each entry stays at its
                 ' default.
@@ -139,6 +140,7 @@ Public Class ClsBeobachter
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1 'Fehler Datenbankzugriff
         End Try
@@ -232,6 +234,9 @@ Public Class ClsBeobachter
                 ' lookup decides the result.
                 Vermessungsstelle.ReadByNummer(dr.Item("nr_vermessungsstelle"))
             End If
+            If result = -1 Then
+                Return -1 'Datenbankfehler
+            End If
             If result = -2 Then
                 '-2 = Kein Datensatz gefunden:
                 dr.Close()
@@ -265,6 +270,9 @@ Public Class ClsBeobachter
                 Nummer = dr.Item("nummer")
                 Vermessungsstelle.ReadByNummer(dr.Item("nr_vermessungsstelle"))
             End If
+            If result = -1 Then
+                Return -1 'Datenbankfehler
+            End If
             If result = -2 Then
                 '-2 = Kein Datensatz gefunden:
                 dr.Close()
@@ -297,21 +305,24 @@ Public Class ClsBeobachter
                 dr.Read()
                 nr_schluessel = dr.Item("nr_vermessungsstelle")
                 liste.Add("Beobachter: " & dr.Item("nummer").ToString & " = " & dr.Item("bezeichnung").ToString)
+                dr.Close()
                 'Vermessungsstelle anzeigen:
                 sql = "SELECT * FROM tabVermessungsstelle WHERE nummer=" & nr_schluessel
                 If Read(sql, dr) = 0 Then
                     dr.Read()
                     nr_schluessel = dr.Item("nr_bereich")
                     liste.Add("Vermessungsstelle: " & dr.Item("nummer").ToString & " = " & dr.Item("bezeichnung").ToString)
-                End If
-                'Bereich anzeigen:
-                sql = "SELECT * FROM tabBereich WHERE nummer=" & nr_schluessel
-                If Read(sql, dr) = 0 Then
-                    dr.Read()
-                    liste.Add("Bereich: " & dr.Item("nummer").ToString & " = " & dr.Item("bezeichnung").ToString)
+                    dr.Close()
+                    'Bereich anzeigen:
+                    sql = "SELECT * FROM tabBereich WHERE nummer=" & nr_schluessel
+                    If Read(sql, dr) = 0 Then
+                        dr.Read()
+                        liste.Add("Bereich: " & dr.Item("nummer").ToString & " = " & dr.Item("bezeichnung").ToString)
+                    End If
                 End If
             Else
                 'Beobachter nicht gefunden!
+                If dr Is Nothing Then Return -1
                 fehler = "Schlüsselnummer nicht gefunden."
                 dr.Close()
                 dr.Dispose()
