@@ -119,6 +119,8 @@ Public Class ClsInstrument
                          Optional out_typbezeichnung As Boolean = False,
                          Optional out_vermessungsstellebezeichnung As Boolean = False) As Integer
         If con.State <> ConnectionState.Open Then con.Open()
+        Dim cmd As OleDbCommand = Nothing
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = "SELECT * FROM tabInstrument"
             If bezeichnung.Trim.Length > 0 Then
@@ -141,11 +143,11 @@ Public Class ClsInstrument
             End If
             ' Sorted by name, then type number, then office number.
             sql = sql & " ORDER BY bezeichnung,nr_instrumententyp,nr_vermessungsstelle"
-            Dim cmd As OleDbCommand = New OleDbCommand
+            cmd = New OleDbCommand
             cmd.Connection = con
             cmd.CommandText = sql
             If bezeichnung.Trim.Length > 0 Then cmd.Parameters.AddWithValue("?", bezeichnung.ToLower)
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            dr = cmd.ExecuteReader
             Do While dr.Read()
                 Dim x As ClsInstrument = New ClsInstrument(con)
                 x.Nummer = dr.Item("nummer")
@@ -165,6 +167,8 @@ Public Class ClsInstrument
             cmd.Dispose()
         Catch ex As Exception
             fehler = ex.ToString
+            If dr IsNot Nothing Then dr.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             Return -1 'Fehler Datenbankzugriff
         End Try
         Return 0 'OK
@@ -272,6 +276,7 @@ Public Class ClsInstrument
             Dim sql As String = "SELECT * FROM tabInstrument WHERE nummer=" & schluessel
             Dim dr As OleDbDataReader = Nothing
             Dim result As Integer = Read(sql, dr)
+            If result = -1 Then Return -1 'Datenbankfehler
             If result = 0 Then
                 dr.Read()
                 ' Here the number is taken from the row.
@@ -303,6 +308,7 @@ Public Class ClsInstrument
             Dim sql As String = "SELECT * FROM tabInstrument WHERE bezeichnung=?"
             Dim dr As OleDbDataReader = Nothing
             Dim result As Integer = Read(sql, dr, bezeichnung)
+            If result = -1 Then Return -1 'Datenbankfehler
             If result = 0 Then
                 dr.Read()
                 ' Keeps the trimmed search text rather than the stored text.
@@ -348,21 +354,24 @@ Public Class ClsInstrument
                 v_nummer = dr.Item("nr_vermessungsstelle")
                 liste.Add("Instrument: " & dr.Item("nummer").ToString & " = " & dr.Item("bezeichnung").ToString)
                 liste.Add("Bemerkung: " & dr.Item("bemerkung").ToString)
+                dr.Close()
                 'Instrumenttyp anzeigen:
                 sql = "SELECT * FROM tabInstrumententyp WHERE nummer=" & t_nummer
                 If Read(sql, dr) = 0 Then
                     dr.Read()
                     liste.Add("Instrumenttyp: " & dr.Item("nummer").ToString & " = " & dr.Item("bezeichnung").ToString)
                 End If
+                dr.Close()
                 'Vermessungsstelle anzeigen:
                 sql = "SELECT * FROM tabVermessungsstelle WHERE nummer=" & v_nummer
                 If Read(sql, dr) = 0 Then
                     dr.Read()
                     liste.Add("Vermessungsstelle: " & dr.Item("nummer").ToString & " = " & dr.Item("bezeichnung").ToString)
                 End If
+                dr.Close()
                 'Magnetfeldmessung:
                 sql = "SELECT * FROM tabMagnetfeldmessungen WHERE NR_instrument=" & schluessel & " ORDER BY datum"
-                Read(sql, dr)
+                If Read(sql, dr) = -1 Then Return -1 'Datenbankfehler
                 Do While dr.Read()
                     ' G and W become the field names, and any other code is shown as stored. The
                     ' result works the same way: 0 and 1 are translated, anything else is shown
@@ -377,6 +386,7 @@ Public Class ClsInstrument
                 Loop
             Else
                 'Instrument nicht gefunden!
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 fehler = "Schlüsselnummer nicht gefunden."
@@ -420,6 +430,7 @@ Public Class ClsInstrument
                 ' The date is formatted by ToString, so its form follows the current culture.
                 txt1 = dr.Item("datum").ToString & " (Gleichfeld = " & ergebnis & ")"
             End If
+            If dr IsNot Nothing Then dr.Close()
             sql = "Select * FROM tabMagnetfeldmessungen WHERE NR_instrument=" & schluessel & " And feldart=""W"" ORDER BY datum DESC"
             If Read(sql, dr) = 0 Then
                 dr.Read()
@@ -431,6 +442,7 @@ Public Class ClsInstrument
                 End If
                 txt2 = dr.Item("datum").ToString & " (Wechselfeld = " & ergebnis & ")"
             End If
+            If dr IsNot Nothing Then dr.Close()
         Catch ex As Exception
             fehler = ex.ToString
             Return -1 'Fehler Datenbankzugriff
