@@ -106,6 +106,7 @@ Public Class ClsInstrumententyp
 
         ' Opening the connection sits outside the Try, so a failing Open throws to the caller
         ' instead of returning -1.
+        Dim dr As OleDbDataReader = Nothing
         Try
             'SELECT-Anweisung zusammenstellen
             Dim sql As String = ""
@@ -124,7 +125,6 @@ Public Class ClsInstrumententyp
                 cmd.Parameters.AddWithValue("@bezeichnung", bezeichnung)
             End If
 
-            Dim dr As OleDbDataReader
             dr = cmd.ExecuteReader
             While dr.Read
                 Dim inst As New ClsInstrumententyp(con)
@@ -138,6 +138,7 @@ Public Class ClsInstrumententyp
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -285,6 +286,8 @@ Public Class ClsInstrumententyp
                     ' Only the first matching row is used.
                     Nummer = CInt(dr("nummer"))
                     Bezeichnung = dr("bezeichnung").ToString
+                Case -1
+                    Return -1
                 Case -2
                     'Daten wurden nicht gefunden
                     dr.Close()
@@ -323,6 +326,8 @@ Public Class ClsInstrumententyp
                     ' The field is set directly, so the text is kept exactly as read without
                     ' trimming.
                     _bezeichnung = dr("bezeichnung").ToString
+                Case -1
+                    Return -1
                 Case -2
                     'Daten wurden nicht gefunden
                     dr.Close()
