@@ -136,6 +136,7 @@ Public Class ClsLatte
 			con.Open()
 		End If
 
+		Dim dr As OleDb.OleDbDataReader = Nothing
 		Try
 			Dim sql As String = "Select * FROM tabLatte"
 
@@ -176,7 +177,7 @@ Public Class ClsLatte
 				' OleDb binds ? by position, so the parameter name has no effect.
 				cmd.Parameters.AddWithValue("@bezeichnung", bezeichnung)
 			End If
-			Dim dr As OleDb.OleDbDataReader = cmd.ExecuteReader()
+			dr = cmd.ExecuteReader()
 
 			While dr.Read
 				' Only Nummer and Bezeichnung are filled. col is appended to, never cleared, so
@@ -191,6 +192,7 @@ Public Class ClsLatte
 			dr.Dispose()
 			cmd.Dispose()
 		Catch ex As Exception
+			If dr IsNot Nothing Then dr.Close()
 			fehler = ex.ToString()
 			Return -1
 		End Try
@@ -353,6 +355,7 @@ Public Class ClsLatte
 			Else
 				' Appends the searched number to the message Read stored.
 				fehler &= " (Lattennummer: """ & schluessel & """)"
+				If dr Is Nothing Then Return -1
 				dr.Close()
 				dr.Dispose()
 				Return -2
@@ -401,6 +404,7 @@ Public Class ClsLatte
 					fehler &= " (Lattenbezeichnung: """ & bezeichnung & """, Lattentypnummer: " & typnummer & ")"
 				End If
 
+				If dr Is Nothing Then Return -1
 				dr.Close()
 				dr.Dispose()
 				Return -3
@@ -440,6 +444,7 @@ Public Class ClsLatte
 
 				' Lattentyp
 				sql = "SELECT * FROM tabLattentyp WHERE nummer=" & nr_typ
+				dr.Close()
 				' The type and office lines are added only when found. A missing one is skipped
 				' without an error.
 				If Read(sql, dr) = 0 Then
@@ -449,6 +454,7 @@ Public Class ClsLatte
 
 				' Vermessungsstelle
 				sql = "SELECT * FROM tabVermessungsstelle WHERE nummer=" & nr_vs
+				dr.Close()
 				If Read(sql, dr) = 0 Then
 					dr.Read()
 					liste.Add("Vermessungsstelle: " & dr("nummer").ToString() & " = " & dr("bezeichnung").ToString())
@@ -456,19 +462,22 @@ Public Class ClsLatte
 
 				' Lattenpaare
 				sql = "SELECT * FROM tabLattenpaar WHERE nr_latte1=" & CInt(schluessel) & " OR nr_latte2=" & CInt(schluessel)
-				' One line per pair, none when there are no rows. The return code is not checked.
-				Read(sql, dr)
+				dr.Close()
+				' One line per pair, none when there are no rows.
+				If Read(sql, dr) = -1 Then Return -1
 				Do While dr.Read()
 					liste.Add("Lattenpaar: " & dr("nummer").ToString())
 				Loop
 
 				' KalsLatten
 				sql = "SELECT * FROM tabKalsLatten WHERE keyLatte=" & CInt(schluessel) & " ORDER BY datum"
-				Read(sql, dr)
+				dr.Close()
+				If Read(sql, dr) = -1 Then Return -1
 				Do While dr.Read()
 					liste.Add("Kalibrierung am: " & dr("datum").ToString())
 				Loop
 			Else
+				If dr Is Nothing Then Return -1
 				fehler = "Schlüssel nicht gefunden."
 				dr.Close()
 				dr.Dispose()
@@ -509,6 +518,10 @@ Public Class ClsLatte
 			Else
 				' With no calibration rows, txt is "Ohne" and the result is still 0.
 				txt = datum
+			End If
+			If dr IsNot Nothing Then
+				dr.Close()
+				dr.Dispose()
 			End If
 
 		Catch ex As Exception
