@@ -57,6 +57,7 @@ Public Class ClsLattenmerkmal
             con.Open()
         End If
 
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = ""
             If bezeichnung.Length = 0 Then
@@ -71,7 +72,7 @@ Public Class ClsLattenmerkmal
             If bezeichnung.Length > 0 Then
                 cmd.Parameters.AddWithValue("?", bezeichnung)
             End If
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            dr = cmd.ExecuteReader
 
             Do While dr.Read
                 ' Only Nummer and Bezeichnung are filled. Konstante and Einheit keep "" and 0 from
@@ -85,6 +86,7 @@ Public Class ClsLattenmerkmal
             cmd.Dispose()
         Catch ex As Exception
             fehler = ex.ToString
+            If dr IsNot Nothing Then dr.Close()
             Return -1
         End Try
         Return 0
@@ -119,10 +121,11 @@ Public Class ClsLattenmerkmal
         Return 0
     End Function
     Function ReadByNummer(ByVal schluessel As Integer) As Integer
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = "SELECT * FROM tabLattenmerkmal WHERE nummer=" & schluessel
-            Dim dr As OleDbDataReader = Nothing
-            If Read(sql, dr) = 0 Then
+            Dim rc As Integer = Read(sql, dr)
+            If rc = 0 Then
                 ' Only the first matching row is used.
                 dr.Read()
                 Nummer = dr("nummer")
@@ -133,26 +136,30 @@ Public Class ClsLattenmerkmal
                 Einheit = dr("einheit")
             Else
                 ' This appends to the text Read stored, so the message keeps Read's wording.
-                fehler &= " (Lattenmerkmalnummer: """ & Nummer & """)"
-                dr.Close()
-                dr.Dispose()
-                Return -2
+                fehler &= " (Lattenmerkmalnummer: """ & schluessel & """)"
+                If dr IsNot Nothing Then
+                    dr.Close()
+                    dr.Dispose()
+                End If
+                Return rc
             End If
 
             dr.Close()
             dr.Dispose()
         Catch ex As Exception
             fehler = ex.ToString
+            If dr IsNot Nothing Then dr.Close()
             Return -1
         End Try
         Return 0
     End Function
     Function ReadByBezeichnung(ByVal bezeichnung As String) As Integer
+        Dim dr As OleDbDataReader = Nothing
         Try
             bezeichnung = Trim(bezeichnung)
             Dim sql As String = "SELECT * FROM tabLattenmerkmal WHERE bezeichnung=?"
-            Dim dr As OleDbDataReader = Nothing
-            If Read(sql, dr, bezeichnung) = 0 Then
+            Dim rc As Integer = Read(sql, dr, bezeichnung)
+            If rc = 0 Then
                 dr.Read()
                 ' This keeps the trimmed argument, not the stored column value.
                 _bezeichnung = bezeichnung
@@ -161,15 +168,18 @@ Public Class ClsLattenmerkmal
                 Einheit = dr("einheit")
             Else
                 fehler &= " (Lattenmerkmalbezeichnung: """ & bezeichnung & """)"
-                dr.Close()
-                dr.Dispose()
-                Return -2
+                If dr IsNot Nothing Then
+                    dr.Close()
+                    dr.Dispose()
+                End If
+                Return rc
             End If
 
             dr.Close()
             dr.Dispose()
         Catch ex As Exception
             fehler = ex.ToString
+            If dr IsNot Nothing Then dr.Close()
             Return -1
         End Try
         Return 0
