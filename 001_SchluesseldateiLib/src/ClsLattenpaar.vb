@@ -101,12 +101,13 @@ Public Class ClsLattenpaar
     'Lattenpaare auflisten
     Public Function List(Optional ByVal NR_latte1 As Integer = -1, Optional ByVal NR_latte2 As Integer = -1, Optional ByVal NR_vermessungsstelle As Integer = -1) As Integer
 
-        'Datenbank öffnen
-        If con.State <> ConnectionState.Open Then
-            con.Open()
-        End If
-
+        Dim dr As OleDbDataReader = Nothing
         Try
+
+            'Datenbank öffnen
+            If con.State <> ConnectionState.Open Then
+                con.Open()
+            End If
 
             'SELECT-Anweisung zusammenstellen
             Dim sql As String = "Select * FROM tabLattenpaar"
@@ -137,7 +138,6 @@ Public Class ClsLattenpaar
             cmd.Connection = con
             cmd.CommandText = sql
 
-            Dim dr As OleDbDataReader
             dr = cmd.ExecuteReader
             While dr.Read
                 ' Only the pair key and the two staff numbers are filled here. The office and the
@@ -154,6 +154,7 @@ Public Class ClsLattenpaar
             cmd.Dispose()
 
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -172,6 +173,7 @@ Public Class ClsLattenpaar
 
         ' A staff matches in either position, so every pair containing it is returned regardless
         ' of which side it is on.
+        Dim dr As OleDbDataReader = Nothing
         Try
 
             'SELECT-Anweisung zusammenstellen
@@ -181,7 +183,6 @@ Public Class ClsLattenpaar
             cmd.Connection = con
             cmd.CommandText = sql
 
-            Dim dr As OleDbDataReader
             dr = cmd.ExecuteReader
             While dr.Read
                 Dim bor As New ClsLattenpaar(con)
@@ -197,6 +198,7 @@ Public Class ClsLattenpaar
             cmd.Dispose()
 
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -213,6 +215,7 @@ Public Class ClsLattenpaar
             con.Open()
         End If
 
+        Dim dr As OleDbDataReader = Nothing
         Try
 
             'SELECT-Anweisung zusammenstellen
@@ -237,18 +240,21 @@ Public Class ClsLattenpaar
                 cmd.Parameters.AddWithValue("@bezeichnung", bezeichnung.ToLower)
             End If
 
-            Dim dr As OleDbDataReader
             dr = cmd.ExecuteReader
             While dr.Read
                 ' Each staff found appends its pairs to col. A pair whose two staffs both match is
                 ' added twice.
-                FindPaarungenByNummer(CInt(dr("nummer")))
+                If FindPaarungenByNummer(CInt(dr("nummer"))) < 0 Then
+                    dr.Close()
+                    Return -1
+                End If
             End While
             dr.Close()
             dr.Dispose()
             cmd.Dispose()
 
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -402,6 +408,8 @@ Public Class ClsLattenpaar
                     ' += appends to any text already in fehler rather than replacing it.
                     fehler += "Schlüsselnummer nicht gefunden."
                     Return -2
+                Case -1
+                    Return -1
             End Select
             dr.Close()
             dr.Dispose()
@@ -441,6 +449,8 @@ Public Class ClsLattenpaar
                     dr.Dispose()
                     fehler += "Schlüsseltext nicht gefunden."
                     Return -3
+                Case -1
+                    Return -1
             End Select
             dr.Close()
             dr.Dispose()
