@@ -40,6 +40,7 @@ Public Class ClsLattenstandpunkt
         If con.State <> ConnectionState.Open Then con.Open()
 
         Dim sql As String
+        Dim dr As OleDbDataReader = Nothing
         Try
             If bezeichnung.Length = 0 Then
                 sql = "SELECT * FROM tabLattenstandpunkt" &
@@ -59,7 +60,7 @@ Public Class ClsLattenstandpunkt
             ' query has no placeholder and gets no parameter.
             If bezeichnung.Length > 0 Then cmd.Parameters.AddWithValue("?", bezeichnung)
 
-            Dim dr As OleDbDataReader = cmd.ExecuteReader()
+            dr = cmd.ExecuteReader()
             While dr.Read()
                 Dim _ClsLattenstandpunkt As New ClsLattenstandpunkt(con)
                 _ClsLattenstandpunkt.Nummer = dr("nummer")
@@ -72,6 +73,7 @@ Public Class ClsLattenstandpunkt
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -119,6 +121,7 @@ Public Class ClsLattenstandpunkt
                 Nummer = dr("nummer")
                 Bezeichnung = dr("bezeichnung").ToString
             Else
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2
@@ -150,6 +153,7 @@ Public Class ClsLattenstandpunkt
                 ' The trimmed argument is kept, not the value read from the table.
                 _bezeichnung = bezeichnung
             Else
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2
