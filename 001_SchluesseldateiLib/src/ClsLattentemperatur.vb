@@ -54,10 +54,11 @@ Public Class ClsLattentemperatur
         Return 0
     End Function
     Function ReadByNummer(ByVal schluessel As Integer) As Integer
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = "SELECT * FROM tabLattentemperatur WHERE nummer=" & schluessel
-            Dim dr As OleDbDataReader = Nothing
-            If Read(sql, dr) = 0 Then
+            Dim rc As Integer = Read(sql, dr)
+            If rc = 0 Then
                 dr.Read()
                 Nummer = dr("nummer")
                 ' The column name starts with a digit and is looked up by string. A DBNull in this
@@ -66,15 +67,21 @@ Public Class ClsLattentemperatur
                 Min = dr("minimum")
                 Max = dr("maximum")
             Else
-                dr.Close()
-                dr.Dispose()
-                Return -2
+                If dr IsNot Nothing Then
+                    dr.Close()
+                    dr.Dispose()
+                End If
+                Return rc
             End If
 
             dr.Close()
             dr.Dispose()
         Catch ex As Exception
             fehler = ex.ToString
+            If dr IsNot Nothing Then
+                dr.Close()
+                dr.Dispose()
+            End If
             Return -1
         End Try
         Return 0
