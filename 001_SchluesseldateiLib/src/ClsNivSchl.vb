@@ -191,7 +191,7 @@ Public Class ClsNivSchl
         liste.Add("|       1=Bolzenlatte=kleinere Nummer       1=Strichcode, keine, 1/100 mm      |")
         liste.Add("|       2=Bolzenlatte=größere Nummer        2=Strichcode, keine, 1/10 mm       |")
         liste.Add("|       3=Nur mit kleinerer Nummer          3=1/2 cm, 60650, 1/20 mm           |")
-        liste.Add("|       4=Nur mit größerer Nummer           4=1/2 cm, 59250, 1720 mm           |")
+        liste.Add("|       4=Nur mit größerer Nummer           4=1/2 cm, 59250, 1/20 mm           |")
         liste.Add("|                                           5=1 cm, 30150, 1/10 mm             |")
         liste.Add("|                                           6=1 cm, 301500, 1/100 mm           |")
         liste.Add("|==============================================================================|")
@@ -466,7 +466,9 @@ Public Class ClsNivSchl
             }.ExecuteReader()
             If reader.HasRows Then
                 reader.Read()
-                Return CInt(reader("version_struktur")) ' für die DB
+                Dim version As Integer = CInt(reader("version_struktur")) ' für die DB
+                reader.Close()
+                Return version
             Else
                 reader.Close()
                 Close()
@@ -506,9 +508,16 @@ Public Class ClsNivSchl
             Dim bool(max) As Boolean
             ' Dim bool(max) gives max + 1 slots, 0 through max. A stored nummer above max or below
             ' 0 throws and is reported as istFehlerDB, and so is a null nummer.
-            Do While reader.Read
-                bool(CInt(reader("nummer"))) = True
-            Loop
+            Try
+                Do While reader.Read
+                    bool(CInt(reader("nummer"))) = True
+                Loop
+            Catch
+                reader.Close()
+                reader.Dispose()
+                cmd.Dispose()
+                Throw
+            End Try
             ' Tabelle von unten abarbeiten und das erste nicht gesetzte bit zurückgeben
             For i As Integer = 0 To max Step 1
                 ' Gaps count as free. With stored numbers 0, 1, 2, 4 and max 9 the result is 3,
@@ -722,7 +731,7 @@ Public Class ClsNivSchl
                         + lattenPaar.Latte1.Typ.Nummer.ToString.PadLeft(2) + Space(9) _
                         + lattenPaar.Latte2.Bezeichnung.ToString.PadLeft(8) + Space(1) _
                         + lattenPaar.Latte2.Typ.Nummer.ToString.PadLeft(2) + Space(8) _
-                        + lattenPaar.Latte1.Vermessungsstelle.Nummer.ToString.PadLeft(4)
+                        + lattenPaar.Vermessungsstelle.Nummer.ToString.PadLeft(4)
                     liste.Add(strInhalte)
                 End If
             Else
