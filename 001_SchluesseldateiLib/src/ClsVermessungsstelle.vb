@@ -115,6 +115,7 @@ Public Class ClsVermessungsstelle
     ''' </summary>
     Public Function List(Optional bezeichnung As String = "", Optional nr_bereich As Integer = -1) As Integer
         If con.State <> ConnectionState.Open Then con.Open()
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = "SELECT * FROM tabVermessungsstelle"
             If bezeichnung.Trim.Length > 0 Then
@@ -131,7 +132,7 @@ Public Class ClsVermessungsstelle
             ' OLE DB binds parameters by position. There is only one ?, so the name does not
             ' matter.
             If bezeichnung.Trim.Length > 0 Then cmd.Parameters.AddWithValue("@bezeichnung", bezeichnung.ToLower)
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            dr = cmd.ExecuteReader
             While dr.Read
                 Dim cls As New ClsVermessungsstelle(con)
                 cls.Nummer = dr("nummer")
@@ -143,6 +144,7 @@ Public Class ClsVermessungsstelle
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -238,6 +240,7 @@ Public Class ClsVermessungsstelle
             Dim sql As String = "SELECT * FROM tabVermessungsstelle WHERE nummer=" & schluessel
             Dim dr As OleDbDataReader = Nothing
             Dim x As Integer = Read(sql, dr)
+            If x = -1 Then Return -1
             If x = 0 Then
                 dr.Read()
                 Nummer = dr("nummer")
@@ -266,6 +269,7 @@ Public Class ClsVermessungsstelle
             Dim sql As String = "SELECT * FROM tabVermessungsstelle WHERE bezeichnung=?"
             Dim dr As OleDbDataReader = Nothing
             Dim x As Integer = Read(sql, dr, bezeichnung)
+            If x = -1 Then Return -1
             If x = 0 Then
                 dr.Read()
                 ' Assigned to the field, so the text read from the database is kept without
@@ -307,19 +311,22 @@ Public Class ClsVermessungsstelle
                 sql = "SELECT * FROM tabBereich WHERE nummer=" & dr("nr_bereich").ToString
                 ' Every section reuses dr. A section with no rows adds nothing, because Read still
                 ' returns a reader.
-                Read(sql, dr)
+                dr.Close()
+                If Read(sql, dr) = -1 Then Return -1
                 While dr.Read
                     liste.Add("Bereich: " & dr("nummer").ToString & " = " & dr("bezeichnung").ToString)
                 End While
                 'BEOBACHTER
                 sql = "SELECT * FROM tabBeobachter WHERE nr_vermessungsstelle=" & schluessel
-                Read(sql, dr)
+                dr.Close()
+                If Read(sql, dr) = -1 Then Return -1
                 While dr.Read
                     liste.Add("Beobachter: " & dr("nummer").ToString & " = " & dr("bezeichnung").ToString)
                 End While
                 'INSTRUMENTE
                 sql = "SELECT * FROM tabInstrument WHERE nr_vermessungsstelle=" & schluessel
-                Read(sql, dr)
+                dr.Close()
+                If Read(sql, dr) = -1 Then Return -1
                 ' Created once and reused for each row, so each instrument shows the type name
                 ' read for it.
                 Dim instTypeCls As New ClsInstrumententyp(con)
@@ -329,7 +336,8 @@ Public Class ClsVermessungsstelle
                 End While
                 'LATTEN
                 sql = "SELECT * FROM tabLatte WHERE nr_vermessungsstelle=" & schluessel
-                Read(sql, dr)
+                dr.Close()
+                If Read(sql, dr) = -1 Then Return -1
                 Dim latteTypeCls As New ClsLattentyp(con)
                 While dr.Read
                     latteTypeCls.ReadByNummer(dr("nr_lattentyp"))
@@ -337,11 +345,13 @@ Public Class ClsVermessungsstelle
                 End While
                 'LATTENPAARE
                 sql = "SELECT * FROM tabLattenpaar WHERE nr_vermessungsstelle=" & schluessel
-                Read(sql, dr)
+                dr.Close()
+                If Read(sql, dr) = -1 Then Return -1
                 While dr.Read
                     liste.Add("Lattenpaar: " & dr("nummer").ToString)
                 End While
             Else
+                If x = -1 Then Return -1
                 fehler = "Schlüsselnummer nicht gefunden."
                 dr.Close()
                 dr.Dispose()
