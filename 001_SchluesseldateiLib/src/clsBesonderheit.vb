@@ -36,6 +36,8 @@ Public Class ClsBesonderheit
             con.Open() 'Öffne Verbindung
         End If
         'Prüfen Verbindung
+        Dim cmd As OleDb.OleDbCommand = Nothing
+        Dim dr As OleDb.OleDbDataReader = Nothing
         Try
             'SQL vorbereiten
             Dim sql As String = ""
@@ -50,7 +52,7 @@ Public Class ClsBesonderheit
                 'Kriterium nach Bezeichnung
                 sql = "SELECT * FROM tabBesonderheit WHERE LCASE(bezeichnung) LIKE ? ORDER BY bezeichnung"
             End If
-            Dim cmd As New OleDb.OleDbCommand
+            cmd = New OleDb.OleDbCommand
             cmd.Connection = con 'aktive Verbindung zuordnen
             cmd.CommandText = sql 'SELECT-Anweisung
             ' After wrapping, a fragment is at least two characters long ("abc" becomes "%abc%"),
@@ -59,7 +61,6 @@ Public Class ClsBesonderheit
             If bezeichnung.Length > 0 Then
                 cmd.Parameters.AddWithValue("?", bezeichnung)
             End If
-            Dim dr As OleDb.OleDbDataReader
             dr = cmd.ExecuteReader() 'Execute Select-Anweisung
             ' Rows are appended and col is never cleared here, so a second List call on the same
             ' object adds every row again.
@@ -76,6 +77,11 @@ Public Class ClsBesonderheit
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then
+                dr.Close()
+                dr.Dispose()
+            End If
+            If cmd IsNot Nothing Then cmd.Dispose()
             fehler = ex.ToString
             Return -1
         End Try
@@ -132,8 +138,10 @@ Public Class ClsBesonderheit
                 Nummer = dr.Item("nummer") 'Schlüssel
                 Bezeichnung = dr.Item("bezeichnung").ToString
             Else
-                dr.Close() 'Reader wieder freigeben
-                dr.Dispose()
+                If dr IsNot Nothing Then
+                    dr.Close() 'Reader wieder freigeben
+                    dr.Dispose()
+                End If
                 Return -2
             End If
             'Reader wieder freigeben
@@ -165,8 +173,10 @@ Public Class ClsBesonderheit
                 ' The trimmed argument is stored, not the column value of the row.
                 _bezeichnung = bezeichnung
             Else
-                dr.Close()
-                dr.Dispose()
+                If dr IsNot Nothing Then
+                    dr.Close()
+                    dr.Dispose()
+                End If
                 Return -2
             End If
             'Reader wieder freigeben
