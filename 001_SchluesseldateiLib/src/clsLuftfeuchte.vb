@@ -35,6 +35,8 @@ Public Class ClsLuftfeuchte
             con.Open() 'Öffne Verbindung
         End If
         'Prüfen Verbindung
+        Dim cmd As New OleDb.OleDbCommand
+        Dim dr As OleDb.OleDbDataReader = Nothing
         Try
             'SQL vorbereiten
             Dim sql As String = ""
@@ -49,7 +51,6 @@ Public Class ClsLuftfeuchte
                 'Kriterium nach Bezeichnung
                 sql = "SELECT * FROM tabLuftfeuchte WHERE LCASE(bezeichnung) LIKE ? ORDER BY bezeichnung"
             End If
-            Dim cmd As New OleDb.OleDbCommand
             cmd.Connection = con 'aktive Verbindung zuordnen
             cmd.CommandText = sql 'SELECT-Anweisung
             ' After wrapping, a fragment is at least two characters long ("abc" becomes "%abc%"),
@@ -58,7 +59,6 @@ Public Class ClsLuftfeuchte
             If Len(bezeicnung) > 0 Then
                 cmd.Parameters.AddWithValue("?", bezeicnung)
             End If
-            Dim dr As OleDb.OleDbDataReader
             dr = cmd.ExecuteReader() 'Execute Select-Anweisung
             ' Rows are appended and col is never cleared here, so a second List call on the same
             ' object adds every row again.
@@ -76,6 +76,11 @@ Public Class ClsLuftfeuchte
             cmd.Dispose()
         Catch ex As Exception
             fehler = ex.ToString
+            If dr IsNot Nothing Then
+                dr.Close()
+                dr.Dispose()
+            End If
+            cmd.Dispose()
             Return -1
         End Try
         Return 0
@@ -131,8 +136,10 @@ Public Class ClsLuftfeuchte
                 Nummer = dr.Item("nummer") 'Schlüssel
                 Bezeichnung = dr.Item("bezeichnung").ToString
             Else
-                dr.Close() 'Reader wieder freigeben
-                dr.Dispose()
+                If dr IsNot Nothing Then
+                    dr.Close() 'Reader wieder freigeben
+                    dr.Dispose()
+                End If
                 Return -2
             End If
             'Reader wieder freigeben
@@ -164,8 +171,10 @@ Public Class ClsLuftfeuchte
                 ' The trimmed argument is stored, not the column value of the row.
                 _bezeichnung = bezeichnung
             Else
-                dr.Close()
-                dr.Dispose()
+                If dr IsNot Nothing Then
+                    dr.Close()
+                    dr.Dispose()
+                End If
                 Return -2
             End If
             'Reader wieder freigeben
