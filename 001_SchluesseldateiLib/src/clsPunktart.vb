@@ -36,6 +36,7 @@ Public Class ClsPunktart
             con.Open() 'Öffne Verbindung
         End If
         'Prüfen Verbindung
+        Dim dr As OleDb.OleDbDataReader = Nothing
         Try
             'SQL vorbereiten
             Dim sql As String = ""
@@ -59,7 +60,6 @@ Public Class ClsPunktart
             If bezeichnung.Length > 0 Then
                 cmd.Parameters.AddWithValue("?", bezeichnung)
             End If
-            Dim dr As OleDb.OleDbDataReader
             dr = cmd.ExecuteReader() 'Execute Select-Anweisung
             ' Rows are appended and col is never cleared here, so a second List call on the same
             ' object adds every row again.
@@ -76,6 +76,7 @@ Public Class ClsPunktart
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -132,8 +133,10 @@ Public Class ClsPunktart
                 Nummer = dr.Item("nummer") 'Schlüssel
                 Bezeichnung = dr.Item("bezeichnung").ToString
             Else
-                dr.Close() 'Reader wieder freigeben
-                dr.Dispose()
+                If dr IsNot Nothing Then
+                    dr.Close() 'Reader wieder freigeben
+                    dr.Dispose()
+                End If
                 Return -2
             End If
             'Reader wieder freigeben
@@ -165,8 +168,10 @@ Public Class ClsPunktart
                 ' The trimmed argument is stored, not the column value of the row.
                 _bezeichnung = bezeichnung
             Else
-                dr.Close()
-                dr.Dispose()
+                If dr IsNot Nothing Then
+                    dr.Close()
+                    dr.Dispose()
+                End If
                 Return -2
             End If
             'Reader wieder freigeben
