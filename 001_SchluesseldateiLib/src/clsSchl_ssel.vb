@@ -107,6 +107,7 @@ Public Class ClsLattentyp
     Public Function List(Optional ByVal bezeichnung As String = "") As Integer
         If con.State <> ConnectionState.Open Then con.Open()
 
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = ""
             ' An empty filter lists every row. Otherwise the text is wrapped in % for a substring
@@ -121,7 +122,7 @@ Public Class ClsLattentyp
             cmd.Connection = con
             cmd.CommandText = sql
             If bezeichnung.Length > 0 Then cmd.Parameters.AddWithValue("@bezeichnung", bezeichnung)
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            dr = cmd.ExecuteReader
 
             While dr.Read
                 Dim tmp As ClsLattentyp
@@ -146,6 +147,7 @@ Public Class ClsLattentyp
             cmd.Dispose()
 
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -301,6 +303,7 @@ Public Class ClsLattentyp
                 ' Appends context to the text set by Read, e.g. Schlüssel/Bezeichnung nicht
                 ' gefunden. (Lattentypnummer: "12").
                 fehler &= " (Lattentypnummer: """ & schluessel & """)"
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2
@@ -332,6 +335,7 @@ Public Class ClsLattentyp
                 IsKlGr = dr("isKlGr")
             Else
                 fehler &= " (Lattentypbezeichnung: """ & bezeichnung & """)"
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 ' A failed name lookup returns -3, not the -2 that Read gave. Fehlertext maps -3
@@ -414,6 +418,7 @@ Public Class ClsLattenhersteller
     Public Function List(Optional ByVal bezeichnung As String = "") As Integer
         If con.State <> ConnectionState.Open Then con.Open()
 
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = ""
             If bezeichnung.Length = 0 Then
@@ -428,7 +433,7 @@ Public Class ClsLattenhersteller
             cmd.Connection = con
             cmd.CommandText = sql
             If bezeichnung.Length > 0 Then cmd.Parameters.AddWithValue("@bezeichnung", bezeichnung)
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            dr = cmd.ExecuteReader
 
             While dr.Read
                 Dim tmp As New ClsLattenhersteller(con)
@@ -442,6 +447,7 @@ Public Class ClsLattenhersteller
             cmd.Dispose()
 
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -542,6 +548,7 @@ Public Class ClsLattenhersteller
                 Bezeichnung = dr("bezeichnung").ToString
             Else
                 fehler &= " (Lattenherstellernummer: """ & schluessel & """)"
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2
@@ -566,6 +573,7 @@ Public Class ClsLattenhersteller
                 _bezeichnung = bezeichnung
             Else
                 fehler &= " (Lattenherstellerbezeichnung: """ & bezeichnung & """)"
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -3
@@ -617,6 +625,7 @@ Public Class ClsAblesefolge
     Public Function List(Optional ByVal bezeichnung As String = "") As Integer
         If con.State <> ConnectionState.Open Then con.Open()
 
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = ""
             If bezeichnung.Length = 0 Then
@@ -629,7 +638,7 @@ Public Class ClsAblesefolge
             cmd.Connection = con
             cmd.CommandText = sql
             If bezeichnung.Length > 0 Then cmd.Parameters.AddWithValue("@bezeichnung", bezeichnung)
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            dr = cmd.ExecuteReader
 
             While dr.Read
                 Dim tmp As New ClsAblesefolge(con)
@@ -643,6 +652,7 @@ Public Class ClsAblesefolge
             cmd.Dispose()
 
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -680,6 +690,7 @@ Public Class ClsAblesefolge
                 Liniv = dr("linivkennung")
             Else
                 ' Unlike the other classes, no key context is appended to fehler here.
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2
@@ -704,6 +715,7 @@ Public Class ClsAblesefolge
                 _bezeichnung = bezeichnung
                 Liniv = dr("liniv")
             Else
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 ' This class returns -2 for a failed name lookup as well, not -3.
