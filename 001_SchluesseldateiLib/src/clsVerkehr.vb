@@ -36,6 +36,8 @@ Public Class ClsVerkehr
             con.Open() 'Öffne Verbindung
         End If
         'Prüfen Verbindung
+        Dim cmd As OleDb.OleDbCommand = Nothing
+        Dim dr As OleDb.OleDbDataReader = Nothing
         Try
             'SQL vorbereiten
             Dim sql As String = ""
@@ -50,7 +52,7 @@ Public Class ClsVerkehr
                 'Kriterium nach Bezeichnung
                 sql = "SELECT * FROM tabVerkehr WHERE LCASE(bezeichnung) LIKE ? ORDER BY bezeichnung"
             End If
-            Dim cmd As New OleDb.OleDbCommand
+            cmd = New OleDb.OleDbCommand
             cmd.Connection = con 'aktive Verbindung zuordnen
             cmd.CommandText = sql 'SELECT-Anweisung
             ' After wrapping, a fragment is at least two characters long ("abc" becomes "%abc%"),
@@ -59,7 +61,6 @@ Public Class ClsVerkehr
             If bezeichnung.Length > 0 Then
                 cmd.Parameters.AddWithValue("?", bezeichnung)
             End If
-            Dim dr As OleDb.OleDbDataReader
             dr = cmd.ExecuteReader() 'Execute Select-Anweisung
             ' Rows are appended and col is never cleared here, so a second List call on the same
             ' object adds every row again.
@@ -76,6 +77,8 @@ Public Class ClsVerkehr
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
+            If cmd IsNot Nothing Then cmd.Dispose()
             fehler = ex.ToString
             Return -1
         End Try
@@ -121,19 +124,19 @@ Public Class ClsVerkehr
     Public Function ReadByNummer(schluessel As Integer) As Integer
         ' Loads the first row with this nummer; further matches are ignored. Any result of Read
         ' other than 0 is passed on as -2.
+        Dim dr As OleDb.OleDbDataReader = Nothing
         Try
             'SQL
             Dim sql As String = "SELECT * FROM tabVerkehr WHERE nummer=" & schluessel
             'Record lesen
-            Dim dr As OleDb.OleDbDataReader = Nothing
             If Read(sql, dr) = 0 Then
                 'Wert übertragen
                 dr.Read()
                 Nummer = dr.Item("nummer") 'Schlüssel
                 Bezeichnung = dr.Item("bezeichnung").ToString
             Else
-                dr.Close() 'Reader wieder freigeben
-                dr.Dispose()
+                If dr IsNot Nothing Then dr.Close() 'Reader wieder freigeben
+                If dr IsNot Nothing Then dr.Dispose()
                 Return -2
             End If
             'Reader wieder freigeben
@@ -141,6 +144,7 @@ Public Class ClsVerkehr
             dr.Dispose()
         Catch ex As Exception
             fehler = ex.ToString
+            If dr IsNot Nothing Then dr.Close()
             Return -1
         End Try
         Return 0
@@ -165,8 +169,8 @@ Public Class ClsVerkehr
                 ' The trimmed argument is stored, not the column value of the row.
                 _bezeichnung = bezeichnung
             Else
-                dr.Close()
-                dr.Dispose()
+                If dr IsNot Nothing Then dr.Close()
+                If dr IsNot Nothing Then dr.Dispose()
                 Return -2
             End If
             'Reader wieder freigeben
