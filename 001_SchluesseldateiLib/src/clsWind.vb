@@ -35,6 +35,8 @@ Public Class ClsWind
             con.Open() 'Öffne Verbindung
         End If
         'Prüfen Verbindung
+        Dim cmd As New OleDb.OleDbCommand
+        Dim dr As OleDb.OleDbDataReader = Nothing
         Try
             'SQL vorbereiten
             Dim sql As String = ""
@@ -49,7 +51,6 @@ Public Class ClsWind
                 'Kriterium nach Bezeichnung
                 sql = "SELECT * FROM tabWind WHERE LCASE(bezeichnung) LIKE ? ORDER BY bezeichnung"
             End If
-            Dim cmd As New OleDb.OleDbCommand
             cmd.Connection = con 'aktive Verbindung zuordnen
             cmd.CommandText = sql 'SELECT-Anweisung
             ' After wrapping, a fragment is at least two characters long ("abc" becomes "%abc%"),
@@ -58,7 +59,6 @@ Public Class ClsWind
             If bezeichnung.Length > 0 Then
                 cmd.Parameters.AddWithValue("?", bezeichnung)
             End If
-            Dim dr As OleDb.OleDbDataReader
             dr = cmd.ExecuteReader() 'Execute Select-Anweisung
             ' Rows are appended and col is never cleared here, so a second List call on the same
             ' object adds every row again.
@@ -76,6 +76,11 @@ Public Class ClsWind
             cmd.Dispose()
         Catch ex As Exception
             fehler = ex.ToString
+            If dr IsNot Nothing Then
+                dr.Close()
+                dr.Dispose()
+            End If
+            cmd.Dispose()
             Return -1
         End Try
         Return 0
@@ -120,25 +125,28 @@ Public Class ClsWind
     Public Function ReadByNummer(schluessel As Integer) As Integer
         ' Loads the first row with this nummer; further matches are ignored. Any result of Read
         ' other than 0 is passed on as -2.
+        Dim dr As OleDb.OleDbDataReader = Nothing
         Try
             'SQL
             Dim sql As String = "SELECT * FROM tabWind WHERE nummer=" & schluessel
             'Record lesen
-            Dim dr As OleDb.OleDbDataReader = Nothing
             If Read(sql, dr) = 0 Then
                 'Wert übertragen
                 dr.Read()
                 Nummer = dr.Item("nummer") 'Schlüssel
                 Bezeichnung = dr.Item("bezeichnung").ToString
             Else
-                dr.Close() 'Reader wieder freigeben
-                dr.Dispose()
+                If dr IsNot Nothing Then
+                    dr.Close() 'Reader wieder freigeben
+                    dr.Dispose()
+                End If
                 Return -2
             End If
             'Reader wieder freigeben
             dr.Close()
             dr.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -164,8 +172,10 @@ Public Class ClsWind
                 ' The trimmed argument is stored, not the column value of the row.
                 _bezeichnung = bezeichnung
             Else
-                dr.Close()
-                dr.Dispose()
+                If dr IsNot Nothing Then
+                    dr.Close()
+                    dr.Dispose()
+                End If
                 Return -2
             End If
             'Reader wieder freigeben
