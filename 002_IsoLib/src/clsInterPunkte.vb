@@ -416,7 +416,7 @@ L0:
     ''' gives 8 - 4 - 1 = 3. "1234" gives -1, clamped to 0. lxy takes the smaller of the Y and X
     ''' counts.
     ''' </summary>
-    Private Sub GetLaengen(ByVal hp As String, ByVal hy As String, ByVal hx As String, ByVal hh As String, ByVal lp As Integer, ByVal lxy As Integer, ByVal lhh As Integer)
+    Private Sub GetLaengen(ByVal hp As String, ByVal hy As String, ByVal hx As String, ByVal hh As String, ByRef lp As Integer, ByRef lxy As Integer, ByRef lhh As Integer)
         lp = Len(hp)
         Dim lx As Long
         Dim h As String = CStr(Fix(CDbl(ChangePunktToKomma(hy))))
@@ -542,6 +542,7 @@ L0:
                 pErrCol.AddString(ex.Message)
                 GoTo L0
 			End Try
+			Try
 
 			For i = 0 To Count - 1
 
@@ -574,7 +575,9 @@ L0:
                 PrintLine(hfile, ChangeKommaToPunkt(CStr(mKoeff2)))
                 PrintLine(hfile, ChangeKommaToPunkt(CStr(mKoeff3)))
             End If
-            FileClose(hfile)
+			Finally
+				FileClose(hfile)
+			End Try
         End If
 L0:
         If pErrCol.Count = 0 Then
