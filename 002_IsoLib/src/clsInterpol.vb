@@ -392,7 +392,7 @@ Ende:
         ' The matrix grows with the square of the point count. For example, 10,000 points give
         ' 100,000,001 Single elements, about 400 MB. A failed allocation is returned as an error,
         ' not thrown.
-        MaxField = mnSP * mnSP
+        MaxField = CLng(mnSP) * mnSP
         Try
             ReDim mHMX(MaxField)
         Catch ex
