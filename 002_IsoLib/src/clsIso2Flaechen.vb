@@ -631,7 +631,7 @@ Public Class clsIso2Flaechen
                 Next
                 If Abgeschlossen Then Exit For
             Next
-            If GefFla Then
+            If Umring.Count > 0 Then
                 ' gefunden => neue Richtung finden
                 GefFla = False
                 Abgeschlossen = False
@@ -660,9 +660,6 @@ Public Class clsIso2Flaechen
                         Next
                         If Abgeschlossen Then Exit For
                     Next
-                    If Not GefFla Then
-                        GoTo TestAbgeschlossen
-                    End If
                 End If
                 ' gehe nach links
                 GefFla = False
