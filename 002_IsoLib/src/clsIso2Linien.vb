@@ -74,6 +74,7 @@ Public Class clsIso2Linien
                 ' are returned.
                 GoTo Fertig
             End Try
+            Try
             For Each objOeb In mColIsoL
                 ' The first point of each line is written with code 2 and all following points
                 ' with code 0, so each line starts a new run. Y comes before X.
@@ -87,7 +88,9 @@ Public Class clsIso2Linien
                     PrintLine(m_UFile2, sOut)
                 Next j
             Next
-            FileClose(m_UFile2)
+            Finally
+                FileClose(m_UFile2)
+            End Try
         End If
 
 Fertig:
@@ -388,11 +391,15 @@ L1:
         Else
             Try
                 Dim sr As New System.IO.StreamReader(FileIn, System.Text.Encoding.Default)
+                Try
                 ' The list is replaced before reading, so the file content takes the place of
                 ' the current lines.
                 mColIsoL = New ArrayList
-                ReadFromOpenFile(sr)
-                sr.Close()
+                Dim errRead As clsErrCol = ReadFromOpenFile(sr)
+                If errRead IsNot Nothing Then errCol = errRead
+                Finally
+                    sr.Close()
+                End Try
             Catch ex As Exception
                 errCol.AddString(ex.Message)
             End Try
