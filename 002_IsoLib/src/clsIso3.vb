@@ -1332,8 +1332,11 @@ Label_Exit:
         If wr Is Nothing Then
             e = New clsErrCol("Datei " & FileOut & " konnte nicht geöffnet werden")
         Else
-            e = Me.WriteToOpenFile(wr)
-            wr.Close()
+            Try
+                e = Me.WriteToOpenFile(wr)
+            Finally
+                wr.Close()
+            End Try
         End If
         Return e
     End Function
@@ -1431,7 +1434,7 @@ Label_Exit:
     ''' Interpol must be set because the header is checked against its ArtInt.
     ''' </summary>
     Public Function ReadFromFile(ByVal FileIn As String) As clsErrCol
-        Dim rd As System.IO.StreamReader
+        Dim rd As System.IO.StreamReader = Nothing
         Dim e As New clsErrCol
         Dim e2 As clsErrCol
         Dim isoAct As clsIso2Linien
@@ -1501,6 +1504,10 @@ Label_Exit:
 
         Catch ex As Exception
             Call e.AddString(ex.Message)
+        Finally
+            If rd IsNot Nothing Then
+                rd.Close()
+            End If
         End Try
 
 Label_Exit:
