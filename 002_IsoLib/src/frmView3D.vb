@@ -396,6 +396,7 @@ Public Class frmView3D
             graph.DrawPolygon(PC, pic3D)
 
         Next i
+        PC.Dispose()
 
         'Titel zeichnen
         If opt.Device = 1 Then
@@ -405,6 +406,8 @@ Public Class frmView3D
             titel = "3D-Darstellung zum Verfahren " & mPrjName
 
             graph.DrawString(titel, font, Brushes.Black, opt.YUr + 20, opt.XUr + 10, format)
+            format.Dispose()
+            font.Dispose()
         End If
 
     End Sub
