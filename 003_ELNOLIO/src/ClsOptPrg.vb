@@ -24,6 +24,7 @@ Public Class ClsOptPrg
             DIsoGili = mDIsoGili
         End Get
         Set(value As Double)
+            SetChanged(mDIsoGili, value)
             mDIsoGili = value
         End Set
     End Property
@@ -32,6 +33,7 @@ Public Class ClsOptPrg
             DIsoHoeli = mDIsoHoeli
         End Get
         Set(value As Double)
+            SetChanged(mDIsoHoeli, value)
             mDIsoHoeli = value
         End Set
     End Property
@@ -60,6 +62,7 @@ Public Class ClsOptPrg
             Return mIsUmringGrenze
         End Get
         Set(Value As Boolean)
+            SetChanged(mIsUmringGrenze, Value)
             mIsUmringGrenze = Value
         End Set
     End Property
@@ -68,6 +71,7 @@ Public Class ClsOptPrg
             FileEditor = mFileEditor
         End Get
         Set(Value As String)
+            SetChanged(mFileEditor, Value)
             mFileEditor = Value
         End Set
     End Property
@@ -81,6 +85,7 @@ Public Class ClsOptPrg
             IsoScala = mIsoScala
         End Get
         Set(Value As PelroRix.clsScala)
+            If Value IsNot mIsoScala Then mChanged = True
             mIsoScala = Value
         End Set
     End Property
@@ -89,6 +94,7 @@ Public Class ClsOptPrg
             Return mScalaGM
         End Get
         Set(value As PelroRix.clsScala)
+            If value IsNot mScalaGM Then mChanged = True
             mScalaGM = value
         End Set
     End Property
@@ -107,6 +113,7 @@ Public Class ClsOptPrg
             MinAuWi = mMinAuWi
         End Get
         Set(Value As Double)
+            SetChanged(mMinAuWi, Value)
             mMinAuWi = Value
         End Set
     End Property
@@ -117,6 +124,7 @@ Public Class ClsOptPrg
 
         End Get
         Set(Value As String)
+            SetChanged(mFileGrenze, Value)
             mFileGrenze = Value
         End Set
     End Property
@@ -125,6 +133,7 @@ Public Class ClsOptPrg
             Return mDirDaten
         End Get
         Set(value As String)
+            SetChanged(mDirDaten, value)
             mDirDaten = value
         End Set
     End Property
@@ -133,6 +142,7 @@ Public Class ClsOptPrg
             Return mWorkmodus
         End Get
         Set(value As Integer)
+            SetChanged(mWorkmodus, value)
             mWorkmodus = value
         End Set
     End Property
@@ -141,6 +151,7 @@ Public Class ClsOptPrg
             Return mGenauigkeitsart
         End Get
         Set(value As Integer)
+            SetChanged(mGenauigkeitsart, value)
             mGenauigkeitsart = value
         End Set
     End Property
@@ -149,6 +160,7 @@ Public Class ClsOptPrg
             Return mOrdnung
         End Get
         Set(value As Integer)
+            SetChanged(mOrdnung, value)
             mOrdnung = value
         End Set
     End Property
@@ -157,6 +169,7 @@ Public Class ClsOptPrg
             Return mSchwerestatus
         End Get
         Set(value As Integer)
+            SetChanged(mSchwerestatus, value)
             mSchwerestatus = value
         End Set
     End Property
@@ -165,6 +178,7 @@ Public Class ClsOptPrg
             Return mHoehenstatus
         End Get
         Set(value As Integer)
+            SetChanged(mHoehenstatus, value)
             mHoehenstatus = value
         End Set
     End Property
@@ -173,6 +187,7 @@ Public Class ClsOptPrg
             Return mInterpolationsart
         End Get
         Set(value As Integer)
+            SetChanged(mInterpolationsart, value)
             mInterpolationsart = value
         End Set
     End Property
@@ -182,6 +197,7 @@ Public Class ClsOptPrg
             Return mSavePrjClosing
         End Get
         Set(value As Boolean)
+            SetChanged(mSavePrjClosing, value)
             mSavePrjClosing = value
         End Set
     End Property
@@ -591,6 +607,7 @@ LoadOptions:
             FileSP = mFileSP
         End Get
         Set(Value As String)
+            SetChanged(mFileSP, Value)
             mFileSP = Value
         End Set
     End Property
@@ -599,6 +616,7 @@ LoadOptions:
             FileIso = mFileIso
         End Get
         Set(Value As String)
+            SetChanged(mFileIso, Value)
             mFileIso = Value
         End Set
     End Property
