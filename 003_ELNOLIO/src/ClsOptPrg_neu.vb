@@ -52,7 +52,7 @@ Public Class ClsOptPrg_neu
             Interpolationsart = CInt(Ini.Read(Application.ProductName, "Interpolationsart", CStr(enumInterpolationsArt.BIBERARIAN_1984), ""))
             Genauigkeitsart = CInt(Ini.Read(Application.ProductName, "Genauigkeitsart", CStr(enumGenauigkeitsArt.GM), ""))
             Ordnung = CInt(Ini.Read(Application.ProductName, "Ordnung", CStr(enumOrdnung.BF), ""))
-            Schwerestatus = CInt(Ini.Read(Application.ProductName, "Schwerestatus", CStr(enumHeightSystem.NORMALHOEHE), ""))
+            Schwerestatus = CInt(Ini.Read(Application.ProductName, "Status", CStr(enumHeightSystem.NORMALHOEHE), ""))
             Hoehenstatus = CInt(Ini.Read(Application.ProductName, "Hoehenstatus", CStr(enumNHN_Bezug.NN_1992), ""))
             TransparenzIsoFlaeche = CInt(Ini.Read(Application.ProductName, "TransparenzIsoFlaeche", CStr(255), ""))
             SPFileWithKoeff = CBool(Ini.Read(Application.ProductName, "Koeffizienten", CStr(False), ""))
@@ -73,7 +73,7 @@ Public Class ClsOptPrg_neu
                 errcol.ErrCode = enumERR.CRITICAL
                 errcol.AddString("Ungültiger Aussenwinkel für Umringspolygone")
             End If
-            FileEditor = Ini.Read(Application.ProductName, "Name Editor", "c:windows\system\notepad.exe", "")
+            FileEditor = Ini.Read(Application.ProductName, "Name Editor", "c:\windows\system\notepad.exe", "")
             DIsoGili = CDbl(Ini.Read(Application.ProductName, "AbstandGitterlinien", CStr(0), "").Replace(".", ","))
             DIsoHoeli = CDbl(Ini.Read(Application.ProductName, "AbstandIsolinien", CStr(0), "").Replace(".", ","))
             DIsoFlaeche = Ini.Read(Application.ProductName, "AbstufungIsoflaechen", CStr(3.0), "").Replace(".", ",")
