@@ -43,7 +43,7 @@ Public Class frmViewELNOLIOPunkte
             Dim anzSpalten As Integer = 5
             If .IsSchwere Or .WithKoeff Then anzSpalten = anzSpalten + 1
             If .IsSchwere Then anzSpalten = anzSpalten + 1
-            If .WithKoeff Then anzSpalten = anzSpalten - 2
+            If .WithKoeff Then anzSpalten = anzSpalten - 1
 
             Dim pi As ClsELNOLIOPunkt
             Dim i As Long
@@ -53,7 +53,7 @@ Public Class frmViewELNOLIOPunkte
             viewPunkte.View = View.Details
             ' "/" yields a Double that is rounded to the nearest Integer, not truncated. For
             ' example, 400 / 4 = 100.
-            mWidth = viewPunkte.Width / (anzSpalten - 1)
+            mWidth = viewPunkte.Width / anzSpalten
 
             viewPunkte.GridLines = True
             viewPunkte.AllowColumnReorder = True
@@ -196,6 +196,9 @@ Public Class frmViewELNOLIOPunkte
             refPunkte = New clsELNOLIOPunkte
             refPunkte.IsSchwere = mPunkte.IsSchwere
             refPunkte.WithKoeff = mPunkte.WithKoeff
+            refPunkte.Koeff1 = mPunkte.Koeff1
+            refPunkte.Koeff2 = mPunkte.Koeff2
+            refPunkte.Koeff3 = mPunkte.Koeff3
             For i = 0 To aList.Count - 1
                 pi = aList(i)
                 refPunkte.Add(i, pi)
@@ -357,6 +360,7 @@ Public Class frmViewELNOLIOPunkte
         mfrm.PunktInfo = pi
         ' Shown modally, so this list stays blocked until the detail window closes.
         mfrm.ShowDialog()
+        mfrm.Dispose()
 
     End Sub
 
@@ -382,6 +386,7 @@ Public Class frmViewELNOLIOPunkte
 
     Private Sub viewPunkte_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewPunkte.Click
         Dim LvItem As ListViewItem
+        If viewPunkte.SelectedItems.Count = 0 Then Exit Sub
         LvItem = viewPunkte.SelectedItems(0)
         ' Records the clicked point as the current point of the unsorted collection.
         mPunkte.AktPunkt = LvItem.Tag
