@@ -177,6 +177,7 @@ Public Class clsKalSpuren
             mConn = rConn
             ReadSelectedForListe = SetDSToListe(ds)
         Catch ex As Exception
+            ReadSelectedForListe = New clsErrCol(ex.Message)
         End Try
         ds = Nothing
     End Function
