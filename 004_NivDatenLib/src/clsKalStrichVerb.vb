@@ -21,6 +21,7 @@ Public Class clsKalStrichVerb
 
     Public Sub New()
         mKey = -1
+        mKeyKal = -1
     End Sub
 
     Public Property Conn As OleDbConnection
