@@ -856,8 +856,7 @@ Fehler:
     End Function
 
     Public Function Exists(ByVal rConn As OleDbConnection) As Boolean
-        Call GetKey(rConn, Me.KeyLatte, Me.Datum, Me.Teilung)
-        If Me.Key = -1 Then
+        If GetKey(rConn, Me.KeyLatte, Me.Datum, Me.Teilung) = -1 Then
             Return False
         Else
             Return True
@@ -868,23 +867,35 @@ Fehler:
         Dim sqlstr As String
         Dim mCmd As OleDbCommand
         Dim key As Integer = -1
+        Dim status As ConnectionState
+        Dim res As Object
         sqlstr = ""
-        sqlstr = "SELECT KeyKalTeilung FROM TabKalsTeilungen WHERE KeyLatte = '" & KeyLatte & "' AND Datum = " & Datum & "ArtTeilung = '" & SqlText(ArtTeilung) & "'"
+        sqlstr = "SELECT KeyKalTeilung FROM TabKalsTeilungen WHERE KeyLatte = " & IntToDBIntStr(KeyLatte) & " AND Datum = " & DBDatum(Datum) & " AND ArtTeilung = '" & SqlText(ArtTeilung) & "'"
         mCmd = New OleDbCommand
         ' Any exception leaves the result at -1. On success, rConn is closed even if it was open
         ' on entry.
         Try
+            status = rConn.State
             If rConn.State <> ConnectionState.Open Then
                 rConn.Open()
             End If
             mCmd.Connection = rConn
             mCmd.CommandText = sqlstr
-            key = mCmd.ExecuteScalar
+            res = mCmd.ExecuteScalar
+            If Not (res Is Nothing OrElse IsDBNull(res)) Then
+                key = res
+            End If
             Try
                 rConn.Close()
             Catch
             End Try
         Catch
+            If status = ConnectionState.Closed Then
+                Try
+                    rConn.Close()
+                Catch
+                End Try
+            End If
         End Try
 
         Return key
