@@ -97,12 +97,16 @@ Public Class clsKalsLatten
             sversion = NivCmdVers.ExecuteScalar
         Catch ex As Exception
             GetDBVersion = "@" & ex.Message
+            Try
+                rConn.Close()
+            Catch
+            End Try
             Exit Function
         End Try
         'Und die Verbindung abbauen
         Try
             ' This also closes a connection the caller had opened before the call. An exception
-            ' above returns before this step.
+            ' above closes the connection in its Catch and returns before this step.
             rConn.Close()
         Catch
         End Try
@@ -317,6 +321,7 @@ L0:
             mConn = rConn
             ReadSelectedKalsForListe = SetDSToListe(ds)
         Catch ex As Exception
+            ReadSelectedKalsForListe = New clsErrCol(ex.Message)
         End Try
         ds = Nothing
     End Function
