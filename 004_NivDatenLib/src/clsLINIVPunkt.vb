@@ -244,9 +244,9 @@ Public Class clsLINIVPunkt
         End Get
         Set(ByVal value As String)
             mAP = value
-            ' IsAP becomes True only for a nonzero number; a blank AP gives APNum 0 and therefore
-            ' False. Setting IsAP directly afterwards overrides this until AP is set again.
-            If IsNumeric(APNum) Then
+            ' IsAP becomes True only for a nonzero number; a blank or non-numeric AP gives False.
+            ' Setting IsAP directly afterwards overrides this until AP is set again.
+            If IsNumeric(mAP) Then
                 If APNum <> 0 Then
                     mIsAP = True
                 Else
