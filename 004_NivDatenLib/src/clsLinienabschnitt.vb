@@ -550,11 +550,18 @@ Public Class clsLinienabschnitt
                             End If
 
                             ' Höhe berechnen
+                            AP = Me.AP
                             For i As Integer = 0 To mStrecken.Count - 2
-                                ' Takes PunktE as the inner point, so the Strecken must already
-                                ' run from AP towards EP, as AktDirStrecken leaves them.
+                                ' Takes the end reached walking from AP as the inner point, the
+                                ' same way as the forward pass, so a Strecke may point either way.
                                 Strecke = CType(mStrecken.Item(i), ClsLINIVStrecke)
-                                Punkt = CType(Strecke.PunktE, clsLINIVPunkt)
+                                If Strecke.AP <> AP Then
+                                    AP = Strecke.AP
+                                    Punkt = CType(Strecke.PunktA, clsLINIVPunkt)
+                                Else
+                                    AP = Strecke.EP
+                                    Punkt = CType(Strecke.PunktE, clsLINIVPunkt)
+                                End If
                                 ' '- dhE * WegA * -1' adds dhE*WegA. HMAP+dhA and HMEP+dhE are two
                                 ' estimates, each weighted by the distance to the opposite end.
                                 ' Example: HMAP 100, dhA 0.8, WegA 1; HMEP 102, dhE -1.25, WegE 3:
