@@ -16,5 +16,5 @@ Friend Module modNivFG
     Public Declare Sub ZulWiderspruchSchleife Lib "NivFG.dll" Alias "_WSCH@24" (ByRef Land As Integer, ByRef Ordnung As Integer, ByRef u As Double, ByRef fgu As Double, ByRef fgo As Double, ByRef lrtn As Integer)
     Public Declare Sub ZulWiderspruchDh Lib "NivFG.dll" Alias "_WDH@24" (ByRef Land As Integer, ByRef Ordnung As Integer, ByRef s As Double, ByRef fgu As Double, ByRef fgo As Double, ByRef lrtn As Integer)
     Public Declare Sub IsZulWiderspruchStrecke Lib "NivFG.dll" Alias "_ISWSTR@28" (ByRef ws As Double, ByRef Land As Integer, ByRef Ordnung As Integer, ByRef s As Double, ByRef zsu As Double, ByRef zso As Double, ByRef lrtn As Integer)
-    Public Declare Function IsZulWiderspruchSchleife Lib "NivFG.dll" Alias "_ISWSCH@28" (ByVal wu As Double, ByVal Land As Integer, ByVal Ordnung As Integer, ByVal u As Double, ByRef zsu As Double, ByRef zso As Double, ByRef lrtn As Integer)
+    Public Declare Sub IsZulWiderspruchSchleife Lib "NivFG.dll" Alias "_ISWSCH@28" (ByRef wu As Double, ByRef Land As Integer, ByRef Ordnung As Integer, ByRef u As Double, ByRef zsu As Double, ByRef zso As Double, ByRef lrtn As Integer)
 End Module
