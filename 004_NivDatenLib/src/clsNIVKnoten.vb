@@ -160,8 +160,8 @@ Public Class clsNIVKnoten
         Dim IdxReST, IdxREcht, Idx2 As Integer
         Dim DwRE, DwLI As Double
         IdxReST = -1
+        j = IdxPrev - 1
         For i = 0 To Me.mVerb.Count - 2
-            j = IdxPrev - 1
             If j < 0 Then
                 j = Me.mVerb.Count - 1
             End If
@@ -170,11 +170,12 @@ Public Class clsNIVKnoten
                 IdxReST = j
                 Exit For
             End If
+            j -= 1
         Next i
 
         IdxREcht = -1
+        j = IdxPrev + 1
         For i = 0 To Me.mVerb.Count - 2
-            j = IdxPrev + 1
             If j > Me.mVerb.Count - 1 Then
                 j = 0
             End If
@@ -183,6 +184,7 @@ Public Class clsNIVKnoten
                 IdxREcht = j
                 Exit For
             End If
+            j += 1
         Next i
 
         ' The same index on both sides means at most one other active link, so no angle comparison
