@@ -88,6 +88,15 @@ Public Class clsNivKnVerbs
                     Else
                         Me.Insert(Idx + 1, rVerbNeu)
                     End If
+                ElseIf wert > Rvorh Then
+                    Idx = Me.Count
+                    For i = 0 To Me.Count - 1
+                        If wert < CType(Me(i), clsNivKnVerb).RichtSort Then
+                            Idx = i
+                            Exit For
+                        End If
+                    Next i
+                    Me.Insert(Idx, rVerbNeu)
                 Else
                     Me.Insert(Idx, rVerbNeu)
                 End If
@@ -143,7 +152,7 @@ Public Class clsNivKnVerbs
         If Idx >= 0 Then
             If DopNeu = -1 Then
                 Me.Insert(Idx, rVerbNeu)
-                IdxPos = Idx - 1
+                IdxPos = Idx
             Else
                 IdxPos = Idx + 1
                 If Idx = Me.Count - 1 Then
