@@ -254,7 +254,7 @@ Public Class clsNivLatte
         Dim DataAdapter As OleDbDataAdapter = Nothing
 
         Try
-            sql = "SELECT TOP 1 tabLatte.nummer FROM tabLatte WHERE tabLatte.nummer > " & KeyLatte
+            sql = "SELECT TOP 1 tabLatte.nummer FROM tabLatte WHERE tabLatte.nummer > " & KeyLatte & " ORDER BY tabLatte.nummer ASC"
             DataAdapter = New OleDbDataAdapter(sql, rConn)
             ds = New DataSet
             DataAdapter.Fill(ds, "tmpTab")
@@ -294,7 +294,7 @@ endproc:
             ds = New DataSet
             DataAdapter.Fill(ds, "tmpTab")
             Dim DataTable As DataTable = ds.Tables("tmpTab")
-            If DataTable.Rows.Count = 0 Then
+            If DataTable.Rows.Count = 0 OrElse IsDBNull(DataTable.Rows(0).Item(0)) Then
                 NewKey = -4
                 GoTo endproc
             End If
@@ -394,7 +394,7 @@ endproc:
         Dim DataAdapter As OleDbDataAdapter = Nothing
 
         Try
-            sql = "SELECT TOP 1 tabLatte.nummer FROM tabLatte WHERE tabLatte.bezeichnung > ?"
+            sql = "SELECT TOP 1 tabLatte.nummer FROM tabLatte WHERE tabLatte.bezeichnung > ? ORDER BY tabLatte.bezeichnung ASC"
             DataAdapter = New OleDbDataAdapter(sql, rConn)
             ' A Nothing number is compared as an empty string, so every non-empty number
             ' qualifies.
@@ -502,6 +502,7 @@ endproc:
             DataAdapter.Fill(ds, "tmpTab")
         Catch ex As Exception
             MsgBox(ex.Message)
+            Return Nothing
         End Try
         Dim DataTable As DataTable = ds.Tables("tmpTab")
         If DataTable.Rows.Count > 0 Then
@@ -516,28 +517,37 @@ endproc:
     End Function
 
     ''' <summary>
-    ''' Returns the key of the staff with this number, or -1 when the query fails. An unopened
+    ''' Returns the key of the staff with this number, or -1 when none has it or the query fails. An unopened
     ''' connection is opened here. After a successful query the connection is closed, whether or
     ''' not it was open on entry.
     ''' </summary>
     Public Shared Function GetKeyByNr(ByRef rConn As OleDbConnection, ByVal StrNr As String) As Integer
         Dim sql As String = ""
         Dim nr As Integer = -1
+        Dim status As ConnectionState
 
         sql = "SELECT nummer FROM tabLatte WHERE bezeichnung = ?"
         Dim cmd As New OleDbCommand
         Try
+            status = rConn.State
             If rConn.State <> ConnectionState.Open Then rConn.Open()
             cmd.Connection = rConn
             cmd.CommandText = sql
             ' A Nothing number is searched as an empty string.
             cmd.Parameters.AddWithValue("?", If(StrNr, ""))
-            nr = cmd.ExecuteScalar
+            Dim o As Object = cmd.ExecuteScalar
+            If o IsNot Nothing AndAlso Not IsDBNull(o) Then nr = o
             Try
                 rConn.Close()
             Catch
             End Try
         Catch
+            If status = ConnectionState.Closed Then
+                Try
+                    rConn.Close()
+                Catch
+                End Try
+            End If
         End Try
         Return nr
 
