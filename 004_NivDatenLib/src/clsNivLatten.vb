@@ -59,6 +59,7 @@ Public Class clsNivLatten
             mConn = rConn
             dc = Me.SetDSToListe(ds)
         Catch ex As Exception
+            dc = New clsErrCol(ex.Message)
         End Try
         ds = Nothing
         Return dc
