@@ -363,6 +363,9 @@ lBegin:
             ' swaps keys with the former first loop and is flagged as the surrounding loop. The
             ' loop directions of the block are set after that.
             If Not lSchleifen Is Nothing Then
+                lAkt = 0
+                lSchleifeMaxKV = Nothing
+                If lSchleifen.Count > 0 Then lSchleifeMaxKV = lSchleifen.Item(0)
                 If lSchleifen.Count > 1 Then
                     lSchleifeMaxKV = lSchleifen.Item(0)
                     For ix = 1 To lSchleifen.Count - 1
@@ -384,7 +387,7 @@ lBegin:
 
                 If lAkt = 0 Then
                     If lDone = False Then
-                        lSchleifeMaxKV.ChangeDir()
+                        If Not lSchleifeMaxKV Is Nothing Then lSchleifeMaxKV.ChangeDir()
                     Else
                         lSchleifen.ChangeDirStartBy(1)
                     End If
@@ -797,6 +800,9 @@ lExit:
             If Err1.ErrCode = -1 Then GoTo lExit
         End If
         Err1 = UpdateSchleifen()
+        If Not Err1 Is Nothing Then
+            Err2.Add(Err1)
+        End If
 
 lExit:
         If Err2.Count = 0 Then
@@ -976,7 +982,7 @@ lExit:
             End If
             For li = 0 To SPKZ.Count - 1
                 lPunktKrz = SPKZ.GetByIndex(li)
-                CreateKnotenByPKZ(lPunktKrz.PKZ)
+                Err1 = CreateKnotenByPKZ(lPunktKrz.PKZ)
             Next
         Else
             Err1 = New clsErrCol("Keine kreuzenden Abschnitte vorhanden")
