@@ -483,9 +483,9 @@ Public Class clsNIVSchleifen
     ''' <param name="StartIdx"></param>
     ''' <remarks></remarks>
     Sub ChangeDirStartBy(ByVal StartIdx As Integer)
-        ' Loops from StartIdx up to the last one are reversed only when StartIdx is below Count -
+        ' Loops from StartIdx up to the last one are reversed only when StartIdx is at most Count -
         ' 1.
-        If StartIdx < Me.Count - 1 Then
+        If StartIdx <= Me.Count - 1 Then
 
             For i As Integer = StartIdx To Me.Count - 1
                 CType(Me(i), clsNIVSchleife).ChangeDir()
