@@ -435,7 +435,7 @@ Public Class clsZWIRNHRStrecken
             End Try
 
 
-            If EPU = "7" And APU = "7" Then
+            If EPU = "7" And Right(AbschnittAP, 1) = "7" Then
                 GetHPStrAbschnitt.AddString("unerlaubte Streckenverbindung: " & InsertSlash(AbschnittAP) & " - " & InsertSlash(AltPunktEP), 0)
             End If
 
@@ -963,7 +963,7 @@ l0:
                             FatError = True
                         End If
                         PunktE = rPunktdaten(ColHPAbschnitte.EP)
-                        If PunktA Is Nothing Or PunktE Is Nothing Then
+                        If PunktE Is Nothing Then
                             BerechneHPKoordinaten.AddString("Endpunkt " & ColHPAbschnitte.EP & " der Teillinie ohne Koordinaten", 0)
                             FatError = True
                         End If
@@ -1044,6 +1044,7 @@ l0:
                 For j = 0 To ColHPAbschnitte.Count - 1
                     Abschnitt = ColHPAbschnitte.Item(j)
                     If Abschnitt.StrIdx.Count > 1 Then
+                        FatError = False
                         PunktA = rPunktdaten(Abschnitt.AP)
                         If PunktA Is Nothing Then
                             BerechneHPKoordinaten.AddString("Anfangspunkt " & Abschnitt.AP & " des Abschnittes ohne Koordinaten", 0)
@@ -1054,7 +1055,7 @@ l0:
                             BerechneHPKoordinaten.AddString("Endpunkt " & Abschnitt.EP & " des Abschnittes ohne Koordinaten", 0)
                             FatError = True
                         End If
-                        If FatError Then Exit For 'zum nächsten Abschnitt gehen 
+                        If FatError Then Continue For 'zum nächsten Abschnitt gehen 
                         Richtung = GetRichtung(PunktA.YM, PunktA.XM, PunktE.YM, PunktE.XM) / 57.29577951308232
                         sPunkt = PunktA
                         rAP = Abschnitt.AP
