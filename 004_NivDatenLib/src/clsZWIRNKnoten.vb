@@ -34,6 +34,7 @@ Public Class clsZWIRNKnoten
 
         Dim RetVal As Boolean
         RetVal = True
+        If colAbschnitte.Count = 3 Then Return -1
         ' Sections with both ends ending in 8 fill pAbschnitt8, then pAbschnitt81. A section
         ' joining the same two points as pAbschnitt8, in either direction, is a spur and is
         ' rejected.
