@@ -382,9 +382,10 @@ Public Class clsZWIRNStrecke
             mKey = CType(rAr.Item(i), String)
             mKey = mKey.ToUpper
             Try : mWert = CType(rAr.Item(i + 1), String)
-                ' A value that fails the check is skipped without an entry in the error list, so
+                ' A value that fails the check is reported in the error list and skipped, so
                 ' mAP or mEP keeps its old value. CheckCompl reports a point that was never set.
                 If CheckIdentWertOfKey(mKey, mWert) <> "" Then
+                    AddIdent.AddString(CheckIdentWertOfKey(mKey, mWert))
                     Continue For
                 Else
                     ' A value that passed the check has the form "1234-5-67890-1". Dropping the
@@ -547,6 +548,7 @@ Public Class clsZWIRNStrecke
         flR2 = 0
         flV1 = 0
         flV2 = 0
+        mWeg = 0
 
         If La_Teil = CShort(1) Or La_Teil = CShort(6) Then
             myFak = 0.01
