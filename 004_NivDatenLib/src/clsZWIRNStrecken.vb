@@ -361,6 +361,7 @@ Write_Exit:
 
                     AufSt = DirectCast(Strecke.BeobAufSt.Item(0), clsZWIRNAufSt)
                     dtemp_t4 = 0
+                    dTemp3 = 0
                     ' Only the first setup decides the reading offset for the whole section.
                     ' Version 11 sections use no offset.
                     If Strecke.version = 11 Then
@@ -382,7 +383,7 @@ Write_Exit:
                             End If
                         Else
                             If dtemp_t4 < 50000 Then
-                                dTemp3 = 301500
+                                dTemp3 = 30150
                             ElseIf dtemp_t4 < 60000 Then
                                 dTemp3 = 59250
                             Else
@@ -498,12 +499,11 @@ Write_Exit:
                                 ' the division rounds half to even: 12345 becomes 1234 and 12355
                                 ' becomes 1236.
                                 If F2 = 100 Then ri = ri / 10
-                                ' The graduation table is picked by La_Stand, not by the role
-                                ' assignment above. For La_Stand 2, a reading can therefore be
-                                ' scaled with one staff and looked up in the other staff's table.
-                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 4 Then
+                                ' The graduation table is picked by La_Stand and belongs to the
+                                ' same staff that scaled the reading above.
+                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 4 Then
                                     GesLattNivTKlLatte1 = LattClass2.GetTV(ri)
-                                ElseIf Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 3 Then
+                                ElseIf Strecke.Hd.La_Stand = 3 Then
                                     GesLattNivTKlLatte1 = LattClass.GetTV(ri)
                                 Else
                                     GoTo LP_Stand_Err
@@ -518,9 +518,9 @@ Write_Exit:
                                 End If
                                 MittKlLatte2 = (LattClass.KalTKl.LattenmeterMicroMeter + LattClass.AusdehnungPPM10 * TempT2Latte1 * LattClass.KalTKl.LattenmeterMicroMeter * 10 ^ -7) * ((vi - ri1) / F2)
                                 If F2 = 100 Then vi = vi / 10
-                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 3 Then
+                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 3 Then
                                     GesLattNivTKlLatte2 = LattClass.GetTV(vi)
-                                ElseIf Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 4 Then
+                                ElseIf Strecke.Hd.La_Stand = 4 Then
                                     GesLattNivTKlLatte2 = LattClass2.GetTV(vi)
                                 Else
                                     GoTo LP_Stand_Err
@@ -540,9 +540,9 @@ Write_Exit:
                                 End If
                                 MittGrLatte1 = (LattClass2.KalTGr.LattenmeterMicroMeter + LattClass2.AusdehnungPPM10 * TempT4Latte2 * LattClass2.KalTGr.LattenmeterMicroMeter * 10 ^ -7) * ((AufSt.R2 - ri_2) / F2)
                                 If F2 = 100 Then ri2 = ri2 / 10
-                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 4 Then
+                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 4 Then
                                     GesLattNivTGrLatte1 = LattClass2.GetTV(ri2)
-                                ElseIf Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 3 Then
+                                ElseIf Strecke.Hd.La_Stand = 3 Then
                                     GesLattNivTGrLatte1 = LattClass.GetTV(ri2)
                                 Else
                                     GoTo LP_Stand_Err
@@ -557,9 +557,9 @@ Write_Exit:
                             End If
                             MittGrLatte2 = (LattClass.KalTGr.LattenmeterMicroMeter + LattClass.AusdehnungPPM10 * TempT4Latte1 * LattClass.KalTGr.LattenmeterMicroMeter * 10 ^ -7) * ((AufSt.V2 - ri_2) / F2)
                             If F2 = 100 Then vi2 = vi2 / 10
-                            If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 3 Then
+                            If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 3 Then
                                 GesLattNivTGrLatte2 = LattClass.GetTV(vi2)
-                            ElseIf Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 4 Then
+                            ElseIf Strecke.Hd.La_Stand = 4 Then
                                 GesLattNivTGrLatte2 = LattClass2.GetTV(vi2)
                             Else
                                 GoTo LP_Stand_Err
@@ -575,9 +575,9 @@ Write_Exit:
                                 End If
                                 MittKlLatte1 = (LattClass.KalTKl.LattenmeterMicroMeter + LattClass.AusdehnungPPM10 * TempT2Latte1 * LattClass.KalTKl.LattenmeterMicroMeter * 10 ^ -7) * ((ri - ri1) / F2)
                                 If F2 = 100 Then ri = ri / 10
-                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 3 Then
+                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 3 Then
                                     GesLattNivTKlLatte1 = LattClass.GetTV(ri)
-                                ElseIf Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 4 Then
+                                ElseIf Strecke.Hd.La_Stand = 4 Then
                                     GesLattNivTKlLatte1 = LattClass2.GetTV(ri)
                                 Else
                                     GoTo LP_Stand_Err
@@ -592,9 +592,9 @@ Write_Exit:
                                 End If
                                 MittKlLatte2 = (LattClass2.KalTKl.LattenmeterMicroMeter + LattClass2.AusdehnungPPM10 * TempT2Latte2 * LattClass2.KalTKl.LattenmeterMicroMeter * 10 ^ -7) * ((vi - ri1) / F2)
                                 If F2 = 100 Then vi = vi / 10
-                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 4 Then
+                                If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 4 Then
                                     GesLattNivTKlLatte2 = LattClass2.GetTV(vi)
-                                ElseIf Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 3 Then
+                                ElseIf Strecke.Hd.La_Stand = 3 Then
                                     GesLattNivTKlLatte2 = LattClass.GetTV(vi)
                                 Else
                                     GoTo LP_Stand_Err
@@ -613,9 +613,9 @@ Write_Exit:
                                     End If
                                     MittGrLatte1 = (LattClass.KalTGr.LattenmeterMicroMeter + LattClass.AusdehnungPPM10 * TempT4Latte1 * LattClass.KalTGr.LattenmeterMicroMeter * 10 ^ -7) * ((ri2 - ri_2) / F2)
                                     If F2 = 100 Then ri2 = ri2 / 10
-                                    If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 3 Then
+                                    If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 3 Then
                                         GesLattNivTGrLatte1 = LattClass.GetTV(ri2)
-                                    ElseIf Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 4 Then
+                                    ElseIf Strecke.Hd.La_Stand = 4 Then
                                         GesLattNivTGrLatte1 = LattClass2.GetTV(ri2)
                                     Else
                                         GoTo LP_Stand_Err
@@ -630,9 +630,9 @@ Write_Exit:
                                     End If
                                     MittGrLatte2 = (LattClass2.KalTGr.LattenmeterMicroMeter + LattClass2.AusdehnungPPM10 * TempT4Latte2 * LattClass2.KalTGr.LattenmeterMicroMeter * 10 ^ -7) * ((vi2 - ri_2) / F2)
                                     If F2 = 100 Then vi2 = vi2 / 10
-                                    If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 4 Then
+                                    If Strecke.Hd.La_Stand = 1 Or Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 4 Then
                                         GesLattNivTGrLatte2 = LattClass2.GetTV(vi2)
-                                    ElseIf Strecke.Hd.La_Stand = 2 Or Strecke.Hd.La_Stand = 3 Then
+                                    ElseIf Strecke.Hd.La_Stand = 3 Then
                                         GesLattNivTGrLatte2 = LattClass.GetTV(vi2)
                                     Else
                                         GoTo LP_Stand_Err
@@ -829,14 +829,13 @@ LattU_Exit:
         Dim Schluessel As String
         For zstrZ = 0 To Me.Count - 1
             Strecke = CType(Me.Item(zstrZ), clsZWIRNStrecke)
-            ' Key is the first four characters of the point number. A shorter APOnly or EPOnly
-            ' throws here, outside the Try.
-            Schluessel = Strecke.APOnly.Substring(0, 4)
+            ' Key is the first four characters of the point number. A shorter one is used whole.
+            Schluessel = Strings.Left(Strecke.AP, 4)
             Try
                 ZNew.Add(Schluessel, Schluessel)
             Catch
             End Try
-            Schluessel = Strecke.EPOnly.Substring(0, 4)
+            Schluessel = Strings.Left(Strecke.EP, 4)
             Try
                 ZNew.Add(Schluessel, Schluessel)
             Catch
@@ -963,16 +962,16 @@ LattU_Exit:
     Public Sub GetMinMaxTemp(ByRef MinT As Integer, ByRef MaxT As Integer)
         Dim itemp As Integer, zstrZ As Integer
         If Me.Count > 0 Then
-            ' The first section seeds both limits without the test for 50. Later values equal to
-            ' 50 are left out.
+            ' The first section seeds both limits. A seed of 50 gives way to the first other
+            ' value, and values equal to 50 are left out.
             itemp = clsNivSchlTab.GetRealTemp(DirectCast(Me.Item(0), clsZWIRNStrecke).Lu_Temp)
             MinT = itemp
             MaxT = itemp
             For zstrZ = 0 To Me.Count - 1
                 itemp = clsNivSchlTab.GetRealTemp(DirectCast(Me.Item(zstrZ), clsZWIRNStrecke).Lu_Temp)
                 If itemp <> 50 Then
-                    If itemp > MaxT Then MaxT = itemp
-                    If itemp < MinT Then MinT = itemp
+                    If MaxT = 50 OrElse itemp > MaxT Then MaxT = itemp
+                    If MinT = 50 OrElse itemp < MinT Then MinT = itemp
                 End If
             Next
         End If
@@ -981,7 +980,7 @@ LattU_Exit:
 
     ''' <summary>
     ''' The scan starts at the first section of KeyBeob. The outputs keep their old values when the
-    ''' list is empty.
+    ''' list holds no section of KeyBeob.
     ''' </summary>
     Public Sub GetMinMaxDatumByBeob(KeyBeob As Integer, ByRef DatFirst As Integer, ByRef DatLast As Integer)
         Dim zstrZ As Integer, zIndex As Integer = -1, Strecke As clsZWIRNStrecke
@@ -994,6 +993,7 @@ LattU_Exit:
                     Exit For
                 End If
             Next
+            If zIndex = -1 Then Exit Sub
             Strecke = DirectCast(Me.Item(zIndex), clsZWIRNStrecke)
             DatFirst = Strecke.DatumJJJJMMTT
             DatLast = Strecke.DatumJJJJMMTT
