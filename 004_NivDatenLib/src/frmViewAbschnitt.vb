@@ -92,6 +92,7 @@ Public Class frmViewAbschnitt
 
     Private Sub viewStrecken_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewStrecken.Click
         ' Click fires before DoubleClick, so the double-click handler sees the leg chosen here.
+        If viewStrecken.SelectedItems.Count = 0 Then Exit Sub
         mViewItem = CType(viewStrecken.SelectedItems.Item(0), System.Windows.Forms.ListViewItem)
         mAktStrecke = CType(mViewItem.Tag, ClsLINIVStrecke)
     End Sub
@@ -125,6 +126,7 @@ Public Class frmViewAbschnitt
         Dim punktInfo As clsLINIVPunkt
 
         ' PunktObjekt finden 
+        If mAbschnitt.Strecken.Count = 0 Then Exit Sub
         punktInfo = CType(CType(mAbschnitt.Strecken(0), ClsLINIVStrecke).PunktA, clsLINIVPunkt)
         With frmPunkt
             .PunktInfo = punktInfo
@@ -139,6 +141,7 @@ Public Class frmViewAbschnitt
         Dim punktInfo As clsLINIVPunkt
 
         ' PunktObjekt finden 
+        If mAbschnitt.Strecken.Count = 0 Then Exit Sub
         punktInfo = CType(CType(mAbschnitt.Strecken(mAbschnitt.Strecken.Count - 1), ClsLINIVStrecke).PunktE, clsLINIVPunkt)
         With frmPunkt
             .PunktInfo = punktInfo
