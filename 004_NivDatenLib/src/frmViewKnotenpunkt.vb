@@ -85,6 +85,7 @@ Public Class frmViewKnotenpunkt
 
     Private Sub viewAbschnitte_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewAbschnitte.Click
         ' aktuelles Listitem und -tag merken
+        If viewAbschnitte.SelectedItems.Count = 0 Then Exit Sub
         mViewItem = CType(viewAbschnitte.SelectedItems.Item(0), ListViewItem)
         ' Remembers the last clicked connection until another row is clicked.
         mAktVerb = CType(mViewItem.Tag, clsNivKnVerb)
