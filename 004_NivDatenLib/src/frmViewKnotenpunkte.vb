@@ -89,6 +89,7 @@ Partial Public Class frmViewKnotenpunkte
     End Sub
 
     Private Sub viewAbschnitte_Click(sender As Object, e As EventArgs) Handles viewAbschnitte.Click
+        If viewAbschnitte.SelectedItems.Count = 0 Then Return
         mViewItem = viewAbschnitte.SelectedItems(0)
         mAktKnoten = CType(mViewItem.Tag, clsNIVKnoten)
     End Sub
