@@ -156,6 +156,7 @@ Public Class frmViewLINIVStrecken
 
         ' The first selected row becomes the current segment, both for double-click and in the
         ' collection.
+        If viewStrecken.SelectedItems.Count = 0 Then Exit Sub
         tItem = viewStrecken.SelectedItems(0)
         mAktStrecke = tItem.Tag
         mStrecken.AktStrecke = mAktStrecke
@@ -276,9 +277,9 @@ Public Class frmViewLINIVStrecken
         mSortStr.Clear()
         For i = 0 To mStrecken.Count - 1
             Obj = mStrecken(i)
-            ' The factor 10000000 spreads small NOK values across the five padded digits used for
+            ' The factor 10000000 spreads small NOK values across the padded digits used for
             ' text ordering.
-            Key = Format2(System.Math.Abs(Obj.VerbNOK) * 10000000.0, "00000") & "_" & Format2(i, "00000")
+            Key = Format2(System.Math.Abs(Obj.VerbNOK) * 10000000.0, "00000000000000000000") & "_" & Format2(i, "00000")
             mSortStr.Add(Key, Obj)
         Next
     End Sub
