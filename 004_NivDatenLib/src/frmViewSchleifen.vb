@@ -108,6 +108,7 @@ Public Class frmViewSchleifen
     ''' </summary>
     Private Sub viewAbschnitte_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewAbschnitte.Click
         'aktuelles Viewitem merken, um es später löschen zu können
+        If viewAbschnitte.SelectedItems.Count = 0 Then Exit Sub
         mViewItem = viewAbschnitte.SelectedItems(0)
 
         'Objekt besorgen, dann wieder anzeigen
