@@ -138,6 +138,7 @@ Public Class frmViewZWIRNHRStrecken
     Private Sub viewStrecken_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles viewStrecken.Click
         ' MultiSelect is False, so SelectedItems(0) is the one clicked row. The row also becomes
         ' AktStrecke of the collection.
+        If viewStrecken.SelectedItems.Count = 0 Then Exit Sub
         mViewItem = viewStrecken.SelectedItems(0)
         mAktHRStrecke = CType(mViewItem.Tag, clsZWIRNHRStrecke)
         mHRStrecken.AktStrecke = mAktHRStrecke
@@ -348,6 +349,7 @@ Public Class frmViewZWIRNHRStrecken
             Dim dlg As New frmViewZWIRNHRStrecke
             dlg.Strecke = mAktHRStrecke
             dlg.ShowDialog()
+            dlg.Dispose()
         Else
             MsgBox("Erst Strecke auswählen")
         End If
@@ -366,15 +368,15 @@ Public Class frmViewZWIRNHRStrecken
             If Not (mAktPKZ = "") Then
                 'Start
                 If viewStrecken.SelectedIndices.Count > 0 Then
-                    startStrecke = viewStrecken.SelectedIndices(0)
+                    startStrecke = viewStrecken.SelectedIndices(0) + 1
                 End If
 
-                'bei markierter Strecke anfangen
-                For i = startStrecke To mSortStrecken.Count - 1
-                    strecke = CType(mSortStrecken(i), clsZWIRNHRStrecke)
+                'nach markierter Strecke anfangen, am Ende von vorn weitersuchen
+                For i = 0 To mSortStrecken.Count - 1
+                    strecke = CType(mSortStrecken((startStrecke + i) Mod mSortStrecken.Count), clsZWIRNHRStrecke)
                     ' The trimmed input must equal the whole AP or EP string.
                     If (strecke.AP = mAktPKZ) Or (strecke.EP = mAktPKZ) Then
-                        Index = i
+                        Index = (startStrecke + i) Mod mSortStrecken.Count
                         Exit For
                     End If
                 Next
@@ -386,10 +388,14 @@ Public Class frmViewZWIRNHRStrecken
                 viewStrecken.SelectedIndices.Add(Index)
                 ' This scrolls the found row to the top of the list.
                 viewStrecken.TopItem = viewStrecken.SelectedItems(0)
+                mViewItem = viewStrecken.SelectedItems(0)
+                mAktHRStrecke = CType(mViewItem.Tag, clsZWIRNHRStrecke)
+                mHRStrecken.AktStrecke = mAktHRStrecke
             Else
                 MessageBox.Show("Strecke zum PKZ nicht gefunden bzw. PKZ nicht angegeben")
             End If
         End If
+        dlg2.Dispose()
     End Sub
 
     Private Sub menSearchStreckeByPunkt_Click(sender As Object, e As EventArgs) Handles menSearchStreckeByPunkt.Click
