@@ -228,10 +228,12 @@ Public Class frmViewZWIRNStrecken
         Else
             MsgBox("Erst Strecke auswählen")
         End If
+        aktView.Dispose()
     End Sub
 
     Private Sub viewStrecken_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewStrecken.Click
         ' The clicked segment becomes current here and in the collection through AktStrecke.
+        If viewStrecken.SelectedItems.Count = 0 Then Exit Sub
         mViewItem = viewStrecken.SelectedItems(0)
         mAktStrecke = CType(mViewItem.Tag, clsZWIRNStrecke)
         mStrecken.AktStrecke = mAktStrecke
@@ -401,16 +403,16 @@ Public Class frmViewZWIRNStrecken
             mAktPKZ = DiaPKZ.PKZ.Trim()
             If mAktPKZ <> "" Then
                 If viewStrecken.SelectedIndices.Count > 0 Then
-                    ab = viewStrecken.SelectedIndices.Item(0)
+                    ab = viewStrecken.SelectedIndices.Item(0) + 1
                 End If
                 ' The rows follow mSortStr order, so a list index is also an mSortStr index. The
-                ' search starts at the first selected row, that row included.
-                For i = ab To mSortStr.Count - 1
-                    aktStrecke = CType(mSortStr.GetByIndex(i), clsZWIRNStrecke)
+                ' search starts after the first selected row and goes on from the top at the end.
+                For i = 0 To mSortStr.Count - 1
+                    aktStrecke = CType(mSortStr.GetByIndex((ab + i) Mod mSortStr.Count), clsZWIRNStrecke)
                     ' The whole stored AP/EP string must equal the trimmed input, including the
                     ' character after the first ten.
                     If aktStrecke.AP = mAktPKZ Or aktStrecke.EP = mAktPKZ Then
-                        selIdx = i
+                        selIdx = (ab + i) Mod mSortStr.Count
                         Exit For
                     End If
                 Next
@@ -420,9 +422,13 @@ Public Class frmViewZWIRNStrecken
                 viewStrecken.SelectedIndices.Clear()
                 viewStrecken.SelectedIndices.Add(selIdx)
                 viewStrecken.TopItem = viewStrecken.SelectedItems(0)
+                mViewItem = viewStrecken.SelectedItems(0)
+                mAktStrecke = CType(mViewItem.Tag, clsZWIRNStrecke)
+                mStrecken.AktStrecke = mAktStrecke
             Else
                 MessageBox.Show("Strecke zum PKZ nicht gefunden bzw. PKZ nicht angegeben")
             End If
         End If
+        DiaPKZ.Dispose()
     End Sub
 End Class
