@@ -295,6 +295,7 @@ Public Module modNivLattenDB
             pAdapter.Fill(rds, "tmpTab")
             rRow = rds.Tables("tmpTab").Rows(0)
         Catch ex As Exception
+            Throw
         End Try
         Try
             LastNr = CStr(rRow("LastNr"))
@@ -321,7 +322,7 @@ Public Module modNivLattenDB
         Try
             rCmd.CommandText = strCmd
             rInt = CInt(rCmd.ExecuteScalar)
-        Catch
+        Catch ex As InvalidCastException
         End Try
         Return rInt
     End Function
