@@ -48,6 +48,7 @@ Public Module modZWIRNDaten
                 ' The node just left becomes PKZOld, so the next GetNextPKZ call does not step
                 ' back to it.
                 PKZOld = pKnoten.PKZ
+                pKnoten = New clsZWIRNKnoten
                 If GetKnoten(PKZNeu, pKnoten, colAbschnitte) < 0 Then Exit While
             End While
         End If
