@@ -493,8 +493,8 @@ Public Class clsOptGrafik
     ''' </summary>
     Public Sub BerechneMass(ByVal dy As Double, ByVal dx As Double, ByVal width As Single, ByVal height As Single)
 
-        ' These fields are written directly, so MassYWert and MassXWert keep their earlier values
-        ' here.
+        ' These fields are written directly, so MassYWert and MassXWert are updated below once
+        ' the common scale is known.
         mMassY = width / dy
         mMassX = height / dx
         If mMassY < mMassX Then
@@ -502,6 +502,8 @@ Public Class clsOptGrafik
         Else
             mMassY = mMassX
         End If
+        mMassYWert = mMassFaktorY / mMassY
+        mMassXWert = mMassFaktorX / mMassX
 
 
         AdaptMassM()
