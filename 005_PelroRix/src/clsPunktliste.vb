@@ -77,6 +77,7 @@ Public Class clsPunktliste
         Exit Function
 
 Err_WriteFile:
+        FileClose(iDat)
         WriteListeAs = -1
     End Function
     ''' <summary>
@@ -98,6 +99,7 @@ Err_WriteFile:
         Exit Function
 
 Err_ReadFile:
+        FileClose(iDat)
         ReadFromFile = -1
     End Function
 
