@@ -196,7 +196,7 @@ Public Class clsScala
         Me.Add(aClsItem)
 
         I = WertLow
-        Do While I < WertHeight
+        Do While I < WertHeight AndAlso Delta <> 0
             aClsItem = CreateScalaItemObject()
             aClsItem.Startwert = I
             aClsItem.Endwert = aClsItem.Startwert + Abs(Delta)
@@ -351,13 +351,13 @@ Public Class clsScala
                 For i = 0 To Count - 1
                     aClsItem = Me.Item(i)
                     If aClsItem.Startwert = MINIMUM Or aClsItem.Startwert = MAXIMUM Or _
-                        aClsItem.Endwert = MINIMUM And aClsItem.Endwert = MAXIMUM Then
+                        aClsItem.Endwert = MINIMUM Or aClsItem.Endwert = MAXIMUM Then
                         DeltaMin = DeltaMin + (aClsItem.Endwert - aClsItem.Startwert)
                         CountDelta = CountDelta + 1
                     End If
                 Next
             End If
-            ' If no item was counted, 0 / 0 gives NaN and that text is stored.
+            ' Every item is counted by one of the two loops, so CountDelta is above 0 here.
             mAbstufung = ChangeKommaToPunkt((DeltaMin / CountDelta).ToString)
         End If
     End Sub
