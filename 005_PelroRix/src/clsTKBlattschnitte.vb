@@ -48,8 +48,8 @@ Public Class clsTKBlattschnitte
     ''' </summary>
     ReadOnly Property Schnitte() As ArrayList
         Get
-            ' Returns the list instance itself. Ini and Ini2 append to it and never clear it, so
-            ' repeated calls accumulate points.
+            ' Returns the list instance itself. Ini and Ini2 clear it and then fill it with the
+            ' points of the new grid.
             Schnitte = mSchnitte
         End Get
     End Property
@@ -102,6 +102,7 @@ Public Class clsTKBlattschnitte
         Dim CountX As Integer = IMaxX - IMinX + 1
         Dim CountY As Integer = IMaxY - IMinY + 1
 
+        mSchnitte.Clear()
         ' Lines are prefilled with Nothing because Capacity adds no elements, and Item(i) = ...
         ' below needs existing indices.
         mSchnitteY = New ArrayList(CountY)
@@ -240,6 +241,7 @@ Public Class clsTKBlattschnitte
         Dim CountX As Integer = IMaxX - IMinX + 1
         Dim CountY As Integer = IMaxY - IMinY + 1
 
+        mSchnitte.Clear()
         mSchnitteY = New ArrayList(CountY)
         For i = 0 To CountY - 1
             Dim Linie As New clsGitterlinie
