@@ -367,7 +367,7 @@ L0:
         Dim back As New SortedList
         Dim blg As clsErrCol = New clsErrCol
         Dim AddedStr As String
-        ' Any error jumps to L0, where only entries already copied into blg are reported.
+        ' Any error jumps to L0, where the pairs found so far are reported.
         On Error GoTo L0
         If rPunkte.Count > 1 Then
             For i = 0 To rPunkte.Count - 2
@@ -385,7 +385,7 @@ L0:
                         Else
                             AddedStr = p1.PKZ & "-" & p2.PKZ
                         End If
-                        back.Add(AddedStr, AddedStr)
+                        back(AddedStr) = AddedStr
                     End If
                 Next
             Next
@@ -396,6 +396,11 @@ L0:
             End If
         End If
 L0:
+        If blg.Count = 0 Then
+            For i = 0 To back.Count - 1
+                blg.AddString(CType(back.GetByIndex(i), String))
+            Next
+        End If
         If blg.Count = 0 Then
             blg = Nothing
         Else
