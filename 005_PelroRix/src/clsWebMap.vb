@@ -340,7 +340,10 @@ Public Class clsWebMap
         End If
 
         Try
-            mImgKarte = CType(System.Drawing.Bitmap.FromStream(s), Bitmap)
+            Dim pMem As New MemoryStream()
+            s.CopyTo(pMem)
+            pMem.Position = 0
+            mImgKarte = CType(System.Drawing.Bitmap.FromStream(pMem), Bitmap)
 
             mIsAlphaByte = IsAlphaByteExists(mImgKarte)
 
@@ -371,7 +374,11 @@ Public Class clsWebMap
     Public Sub DimmImgKarte2()
 
         If mIsAlphaByte = False Then
+            Dim pOld As Bitmap = mImgKarte
             mImgKarte = DimmBmp(mImgKarte, mDimmwert)
+            If Not pOld Is mImgKarte Then
+                pOld.Dispose()
+            End If
         End If
 
     End Sub
@@ -392,6 +399,7 @@ Public Class clsWebMap
             newBm = New Bitmap(maxX, maxY, Imaging.PixelFormat.Format32bppArgb)
             g = Graphics.FromImage(newBm)
             g.DrawImage(bm, 0, 0, maxX, maxY)
+            g.Dispose()
             bm = newBm
         End If
 
