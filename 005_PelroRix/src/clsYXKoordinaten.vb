@@ -27,6 +27,7 @@ Public Class clsYXKoordinaten
                 ' never have been opened.
                 GoTo nureinmalfinallyohneEndeWennFown
             End Try
+            Try
             Do While Not EOF(pF)
                 i += 1
                 pAL = TokensToArrayListD(Trim(LineInput(pF)), " ")
@@ -35,8 +36,8 @@ Public Class clsYXKoordinaten
                 ' the list already holds.
                 If pAL.Count > 1 Then
                     pYXKoor = New clsYXKoordinate
-                    ' A token that is not a number throws out of the method, because only the open
-                    ' is guarded.
+                    ' A token that is not a number throws out of the method; the file is closed
+                    ' before.
                     pY = CDbl(ChangePunktToKomma(CStr(pAL.Item(0))))
                     pX = CDbl(ChangePunktToKomma(CStr(pAL.Item(1))))
                     ' Every point is converted from Gauss-Krüger to UTM zone 32 as it is read.
@@ -49,6 +50,10 @@ Public Class clsYXKoordinaten
                     ReadFromFile.AddString("Zeile " & i & ":Koordinaten nicht vollständig")
                 End If
             Loop
+            Catch
+                FileClose(pF)
+                Throw
+            End Try
         End If
 nureinmalfinallyohneEndeWennFown:
         Try
@@ -83,6 +88,7 @@ nureinmalfinallyohneEndeWennFown:
                 ReadFromFileOri.AddString("Fehler beim Öffnen: " & ex.Message)
                 GoTo nureinmalfinallyohneEndeWennFown
             End Try
+            Try
             Do While Not EOF(pF)
                 i += 1
                 pAL = TokensToArrayListD(Trim(LineInput(pF)), " ")
@@ -97,6 +103,10 @@ nureinmalfinallyohneEndeWennFown:
                     ReadFromFileOri.AddString("Zeile " & i & ":Koordinaten nicht vollständig")
                 End If
             Loop
+            Catch
+                FileClose(pF)
+                Throw
+            End Try
         End If
 nureinmalfinallyohneEndeWennFown:
         Try
@@ -130,6 +140,7 @@ nureinmalfinallyohneEndeWennFown:
                 ReadUTMFromFile.AddString("Fehler beim Öffnen: " & ex.Message)
                 GoTo nureinmalfinallyohneEndeWennFown
             End Try
+            Try
             Do While Not EOF(pF)
                 i += 1
                 pAL = TokensToArrayListD(Trim(LineInput(pF)), " ")
@@ -144,6 +155,10 @@ nureinmalfinallyohneEndeWennFown:
                     ReadUTMFromFile.AddString("Zeile " & i & ":Koordinaten nicht vollständig")
                 End If
             Loop
+            Catch
+                FileClose(pF)
+                Throw
+            End Try
         End If
 nureinmalfinallyohneEndeWennFown:
         Try
@@ -244,6 +259,10 @@ nureinmalfinallyohneEndeWennFown:
             pFirst = CType(Me.Item(0), clsYXKoordinate)
             pSec = CType(Me.Item(1), clsYXKoordinate)
             If Me.Count >= 3 Then
+                modFB712EngTools.Geradenschnitt(ya, xa, ye, xe, pFirst.Y, pFirst.X, pSec.Y, pSec.X, ys, xs, pCross, pState)
+                If pCross = 1 Then
+                    Return 0
+                End If
                 pFirst = pSec
                 For i As Long = 2 To Me.Count - 1
                     pSec = CType(Me.Item(CInt(i)), clsYXKoordinate)
@@ -347,6 +366,7 @@ nureinmalfinallyohneEndeWennFown:
         FileClose(pF)
         Exit Function
 errhandler:
+        FileClose(pF)
         SaveFileAs = -1
     End Function
 
