@@ -92,6 +92,7 @@ Public Class ControlMapsThread
         ' gives map 2, so a 500 pixel tile is drawn 1000 pixels wide.
         Dim map As Double = dpi / calcdpi
 
+        Try
         mMap.WMSLayers = opt.WMSLayers
         mMap.Mass = opt.MassYmWert
         mMap.MassWert = opt.MassWertMap
@@ -237,11 +238,13 @@ Public Class ControlMapsThread
             End If
         End If
 
+        Finally
         'Karte muß immer disposed werden.
         If mMap.ImgKarte IsNot Nothing Then
             mMap.ImgKarte.Dispose()
             mMap = Nothing
         End If
+        End Try
 
     End Sub
 
