@@ -5,7 +5,7 @@ Public Class frmEditPrntOptions
     Private mDy As Double
     Private mDx As Double
 
-    Private mbFirst As Boolean
+    Private mbFirst As Boolean = True
     Private mLock As Boolean
 
 
@@ -96,7 +96,6 @@ Public Class frmEditPrntOptions
             End If
             ' The lock stops the TextChanged handlers from recalculating while this method writes
             ' a total back into a field.
-            mLock = True
             RandLinks = 0
             ' Empty margin fields count as 0 here, but they fail validation on OK.
             RandRechts = 0
@@ -111,6 +110,7 @@ Public Class frmEditPrntOptions
             ' margins 10 + 10, graphic margins 0: 500 + 20 = 520 mm, shown as 52.00.
             Ausmass = mDy * 1000 / Masstab + RandLinks + RandRechts + Opt.GrafikRandLinks + Opt.GrafikRandRechts
             Ausmass = Ausmass / 10
+            mLock = True
             txtBreiteGesamt.Text = Format(Ausmass, "0.00")
             mLock = False
         End If
@@ -265,6 +265,7 @@ ErrExit:
         Dim MassY As Double
         Dim Mass As Double
 
+        On Error GoTo ErrExit
 
         If txtBreiteGesamt.Text = "" Then
             Exit Sub
@@ -293,10 +294,12 @@ ErrExit:
             mLock = False
         End If
 
+ErrExit:
     End Sub
     Private Sub AktMassX()
         Dim MassX As Double
 
+        On Error GoTo ErrExit
         If txtHoeheGesamt.Text = "" Then
             Exit Sub
         End If
@@ -315,6 +318,7 @@ ErrExit:
             mLock = False
         End If
 
+ErrExit:
     End Sub
 
 
@@ -338,21 +342,31 @@ ErrExit:
 
         If txtRandLinks.Text = "" Then
             col.AddString("Rand links fehlt")
+        ElseIf Not IsNumeric(ChangePunktToKomma(txtRandLinks.Text)) Then
+            col.AddString("Rand links ungültig")
         End If
         If txtRandOben.Text = "" Then
             col.AddString("Rand oben fehlt")
+        ElseIf Not IsNumeric(ChangePunktToKomma(txtRandOben.Text)) Then
+            col.AddString("Rand oben ungültig")
         End If
         If txtRandRechts.Text = "" Then
             col.AddString("Rand rechts fehlt")
+        ElseIf Not IsNumeric(ChangePunktToKomma(txtRandRechts.Text)) Then
+            col.AddString("Rand rechts ungültig")
         End If
         If txtRandUnten.Text = "" Then
             col.AddString("Rand unten fehlt")
+        ElseIf Not IsNumeric(ChangePunktToKomma(txtRandUnten.Text)) Then
+            col.AddString("Rand unten ungültig")
         End If
 
         If txtMass.Text = "" Then
             col.AddString("Maßstab für Lage fehlt")
         Else
-            If ChangePunktToKomma(txtMass.Text) <= 0 Then
+            If Not IsNumeric(ChangePunktToKomma(txtMass.Text)) Then
+                col.AddString("Maßstab für Lage ungültig")
+            ElseIf ChangePunktToKomma(txtMass.Text) <= 0 Then
                 col.AddString("Maßstabswert für Lage zu klein")
             End If
         End If
@@ -362,7 +376,9 @@ ErrExit:
             If txtMassH.Text = "" Then
                 col.AddString("Maßstab für " + mBez3teDimension + " fehlt")
             Else
-                If ChangePunktToKomma(txtMassH.Text) <= 0 Then
+                If Not IsNumeric(ChangePunktToKomma(txtMassH.Text)) Then
+                    col.AddString("Maßstab für " + mBez3teDimension + " ungültig")
+                ElseIf ChangePunktToKomma(txtMassH.Text) <= 0 Then
                     col.AddString("Maßstabswert für " + mBez3teDimension + " zu klein")
                 End If
             End If
@@ -371,13 +387,16 @@ ErrExit:
         If txtBreiteGesamt.Text = "" Then
             col.AddString("Ausmaß Breite insgesamt fehlt")
         Else
-            If ChangePunktToKomma(txtBreiteGesamt.Text) <= 0 Then
+            If Not IsNumeric(ChangePunktToKomma(txtBreiteGesamt.Text)) Then
+                col.AddString("Ausmaß Breite insgesamt ungültig")
+            ElseIf ChangePunktToKomma(txtBreiteGesamt.Text) <= 0 Then
                 col.AddString("Ausmass für Breite insgesamt zu klein")
             End If
         End If
 
         If col.Count > 0 Then
             MessageBox.Show(col.GetStringAll(), "Fehler")
+            mCheckData = False
             ' Cancelling the close keeps the dialog open so the listed entries can be corrected.
             e.Cancel = True
             Exit Sub
