@@ -402,7 +402,7 @@ L0:
             ' Needs mAnzEbenen+1 entries from the pool of MAX_EBENEN, so at most nine levels can
             ' be offered. Entry 0 reads "keine", 1 reads "Ebene 1", and from 2 on "bis Ebene i".
             ' Tag holds i, which MenEbene_Click reads back.
-            For i = 0 To mAnzEbenen
+            For i = 0 To Math.Min(mAnzEbenen, MAX_EBENEN - 1)
                 If i = 0 Then
                     mStext = "keine"
                 ElseIf i = 1 Then
@@ -445,6 +445,7 @@ L0:
         If FileDiaOpen.ShowDialog = DialogResult.OK AndAlso FileDiaOpen.FileName <> "" Then
             'Speicherfreigabe
             Me.mErr.Clear()
+            mAnzEbenen = -1
             Dim newErr As clsErrCol = New clsErrCol
             ' Returns Nothing on success and fills newErr. Otherwise it returns a collection
             ' describing the failure, which is shown instead. Lines are nested by leading tabs.
