@@ -108,8 +108,8 @@ Public Class frmErrColBox
             Next i2
         Next i1
 
-        mTree.EndUpdate()
 ErrorHandler:
+        mTree.EndUpdate()
 
     End Sub
 
