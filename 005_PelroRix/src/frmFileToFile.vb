@@ -166,8 +166,8 @@ Public Class frmFileToFile
                 e.Cancel = True
                 Exit Sub
             End If
-            ' Compared as plain text and case-sensitive (Option Compare Binary).
-            If txtFileIn.Text = txtFileOut.Text Then
+            ' Compared as full paths, ignoring letter case.
+            If SameFile(txtFileIn.Text, txtFileOut.Text) Then
                 MsgBox("Ein- und Ausgabedatei sind identisch")
                 e.Cancel = True
                 Exit Sub
@@ -177,6 +177,15 @@ Public Class frmFileToFile
         End If
 
     End Sub
+
+    Private Function SameFile(ByVal a As String, ByVal b As String) As Boolean
+        Try
+            Return String.Equals(System.IO.Path.GetFullPath(a), System.IO.Path.GetFullPath(b), _
+                                 StringComparison.OrdinalIgnoreCase)
+        Catch ex As Exception
+            Return String.Equals(a, b, StringComparison.OrdinalIgnoreCase)
+        End Try
+    End Function
 
     Private Sub frmFileToFile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.lblFileIn.Text = mBezFileIn
@@ -213,9 +222,15 @@ Public Class frmFileToFile
         If txtFileIn.Text = "" Then
             Exit Sub
         End If
-        Dim fileName = System.IO.Path.GetFileNameWithoutExtension(txtFileIn.Text)
-        Dim directory As String = System.IO.Path.GetDirectoryName(txtFileIn.Text)
-        Me.txtFileOut.Text = directory & "\" & fileName & mSuffixFileOut
+        Try
+            Dim fileName = System.IO.Path.GetFileNameWithoutExtension(txtFileIn.Text)
+            Dim directory As String = System.IO.Path.GetDirectoryName(txtFileIn.Text)
+            Me.txtFileOut.Text = System.IO.Path.Combine(If(directory, String.Empty), fileName & mSuffixFileOut)
+        Catch ex As ArgumentException
+            Exit Sub
+        Catch ex As System.IO.PathTooLongException
+            Exit Sub
+        End Try
     End Sub
 
     Private Sub txtFileIn_MouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFileIn.MouseEnter
