@@ -206,6 +206,7 @@ Public Class frmTwoFileToFile
         ' Only cmdOK_Click sets mbOK to True, so the checks run only after OK. Any other close
         ' skips them and leaves the properties as they were.
         If Me.mbOK = True Then
+            Me.mbOK = False
             ' The three empty checks come before the pair checks, so each message names the first
             ' field that fails.
             If Not Me.txtFileIn.Text <> "" Then
@@ -224,17 +225,17 @@ Public Class frmTwoFileToFile
                 Exit Sub
             End If
             '
-            If Me.txtFileIn.Text = Me.txtFileOut.Text Then
+            If SameFile(Me.txtFileIn.Text, Me.txtFileOut.Text) Then
                 MsgBox(Me.mBezFileIn & " und " & Me.mBezFileOut & " sind identisch")
                 e.Cancel = True
                 Exit Sub
             End If
-            If Me.txtFileIn2.Text = Me.txtFileOut.Text Then
+            If SameFile(Me.txtFileIn2.Text, Me.txtFileOut.Text) Then
                 MsgBox(Me.mBezFileIn2 & " und " & Me.mBezFileOut & " sind identisch")
                 e.Cancel = True
                 Exit Sub
             End If
-            If Me.txtFileIn.Text = Me.txtFileIn2.Text Then
+            If SameFile(Me.txtFileIn.Text, Me.txtFileIn2.Text) Then
                 MsgBox(Me.mBezFileIn & " und " & Me.mBezFileIn2 & " sind identisch")
                 e.Cancel = True
                 Exit Sub
@@ -274,6 +275,14 @@ Public Class frmTwoFileToFile
         Me.mbOK = False
         Me.Close()
     End Sub
+
+    Private Function SameFile(ByVal a As String, ByVal b As String) As Boolean
+        Try
+            Return String.Equals(System.IO.Path.GetFullPath(a), System.IO.Path.GetFullPath(b), StringComparison.OrdinalIgnoreCase)
+        Catch ex As Exception
+            Return String.Equals(a, b, StringComparison.OrdinalIgnoreCase)
+        End Try
+    End Function
 
 #End Region
 
