@@ -449,7 +449,7 @@ L0:
     End Function
 
     Public Function ShowErrCol(ByRef colErr As clsErrCol, ByVal WithButton As Boolean) As Boolean
-        Return ShowInfoCol(colErr, Application.ProductName + " - Fehlermeldungen")
+        Return ShowInfoCol(colErr, Application.ProductName + " - Fehlermeldungen", WithButton, "") = DialogResult.OK
     End Function
     ''' <summary>
     ''' Returns True only when the dialog closes with Yes. Any error, including one while opening
@@ -462,6 +462,7 @@ L0:
         frm.Err = colErr
         frm.Text = Titel
         If frm.ShowDialog = DialogResult.Yes Then ShowInfoCol = True
+        frm.Dispose()
 L0:
     End Function
 
@@ -475,6 +476,7 @@ L0:
 
         frm.Text = Titel
         If frm.ShowDialog = DialogResult.Yes Then ShowInfoList = True
+        frm.Dispose()
 L0:
     End Function
     Public Function ShowInfoCol(ByRef colErr As clsErrCol, ByVal Titel As String, ByVal breite As Integer, ByVal hoehe As Integer, ByVal IsTreeView As Boolean) As Boolean
@@ -487,6 +489,7 @@ L0:
         frm.Err = colErr
         frm.Text = Titel
         If frm.ShowDialog = DialogResult.Yes Then ShowInfoCol = True
+        frm.Dispose()
 L0:
     End Function
     ''' <summary>calls form to show members and message of error-instances evt. with Detail</summary>
@@ -503,6 +506,7 @@ L0:
         frm.Err = colErr
         frm.Text = Titel
         ShowInfoCol = frm.ShowDialog
+        frm.Dispose()
     End Function
     ''' <summary>calls form to show members and message of error-instances evt. with Detail</summary>
     ''' <param name="colErr">error-collection</param>
@@ -519,6 +523,7 @@ L0:
         frm.Err = colErr
         frm.Text = Titel
         ShowInfoCol = frm.ShowDialog
+        frm.Dispose()
     End Function
     ''' <summary>shows formular with tree-view of message and member-info to all error-instances with option expand or collapse </summary>
     ''' <param name="colErr">error-collection</param>
@@ -529,6 +534,7 @@ L0:
         frm.Err = colErr
         frm.Text = Titel
         ShowInfoBox = frm.ShowDialog
+        frm.Dispose()
     End Function
 
     Public Function ShowInfoList(ByRef colErr As clsErrCol, ByVal Titel As String, ByVal breite As Integer, ByVal hoehe As Integer, ByVal IsTreeView As Boolean) As Boolean
@@ -541,6 +547,7 @@ L0:
         frm.Err = colErr
         frm.Text = Titel
         If frm.ShowDialog = DialogResult.Yes Then ShowInfoList = True
+        frm.Dispose()
 L0:
     End Function
     ''' <summary>
@@ -934,9 +941,9 @@ L0:
             End If
         Else                    'kein NKST
             If einsInDouble <> 0 Then
-                ' Integer input gets a format of zeros three longer than the input, so the
+                ' Integer input gets a format of zeros three longer than its digits, so the
                 ' thousandfold value is shown in full.
-                s = New String("0"c, StrEins.Length + 3)
+                s = New String("0"c, StrEins.TrimStart("-"c).Length + 3)
             Else
                 s = "0"
             End If
@@ -994,7 +1001,7 @@ L0:
             End If
         End If
         StrMilliToStrEins = Format2(milliInDouble, s)
-        If trennZei = "." Then StrMilliToStrEins = ChangeKommaToPunkt(StrMilliToStrEins)
+        If trennZei = "," Then StrMilliToStrEins = ChangePunktToKomma(StrMilliToStrEins)
 L0:
     End Function
 
