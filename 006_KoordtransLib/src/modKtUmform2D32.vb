@@ -379,8 +379,8 @@ Module modKtUmform2D32
                          ByRef KTR As Integer, ByRef STH As Double,
                          ByRef ATH As Double, ByRef BTH As Double,
                          ByRef indVMS As Integer, ByRef yp1 As Double,
-                         ByVal xp1 As Double, ByRef yp2 As Double,
-                         ByVal xp2 As Double, ByRef indvorPAS As Integer,
+                         ByRef xp1 As Double, ByRef yp2 As Double,
+                         ByRef xp2 As Double, ByRef indvorPAS As Integer,
                          ByRef ind2PAS As Integer, ByRef ind2nextPAS As Integer,
                          ByRef ind2lastPAS As Integer, ByRef returnkennung As Integer,
                          ByRef fehlerkennung As Integer)
