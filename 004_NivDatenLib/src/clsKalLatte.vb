@@ -1342,7 +1342,7 @@ L0:
         Try
             ' The argument is compared with KeyKallatte. The return codes -4 and -5 mean the same
             ' as in GetFirstKey.
-            strSql = "SELECT TOP 1 TabKalsLatten.KeyKallatte FROM TabKalsLatten WHERE TabKalsLatten.KeyKallatte > " & KeyLatte
+            strSql = "SELECT TOP 1 TabKalsLatten.KeyKallatte FROM TabKalsLatten WHERE TabKalsLatten.KeyKallatte > " & KeyLatte & " ORDER BY TabKalsLatten.KeyKallatte ASC"
             da = New OleDbDataAdapter(strSql, rConn)
             ds = New DataSet
             da.Fill(ds, "tmpTab")
@@ -1378,7 +1378,7 @@ L0:
 
             dt = ds.Tables.Item("tmpTab")
 
-            If dt.Rows.Count = 0 Then
+            If dt.Rows.Count = 0 OrElse IsDBNull(dt.Rows.Item(0).Item(0)) Then
                 GetPrevKey = -4
                 GoTo L0
             End If
