@@ -311,6 +311,7 @@ Public Class clsELNOLIOPunkte
                 WriteKoeffToFile.Name = "Fehler beim Schreiben der Koeffizientendatei"
                 Exit Function
             End Try
+            Try
             textline = "Interpolation-Punktdateiformat 20151110"
             PrintLine(File1, textline)
             ' The file holds the header, the three system lines, one line per point, and then the
@@ -339,7 +340,9 @@ Public Class clsELNOLIOPunkte
             textline = mKoeff3
             PrintLine(File1, textline)
 
-            FileClose(File1)
+            Finally
+                FileClose(File1)
+            End Try
         End If
         If WriteKoeffToFile.Count = 0 Then
             WriteKoeffToFile = Nothing
