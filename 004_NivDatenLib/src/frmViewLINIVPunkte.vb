@@ -238,6 +238,7 @@ Public Class frmViewLINIVPunkte
 
     Private Sub viewPunkte_Click(sender As Object, e As EventArgs) Handles viewPunkte.Click
         Dim tItem As ListViewItem
+        If viewPunkte.SelectedItems.Count = 0 Then Exit Sub
         tItem = viewPunkte.SelectedItems(0)
 
         ' The current point is kept here for DoubleClick and is also passed to the point data.

@@ -113,6 +113,7 @@ Public Class frmViewLinienabschnitte
     Private Sub viewAbschnitte_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewAbschnitte.Click
         Dim Item As ListViewItem
 
+        If viewAbschnitte.SelectedItems.Count = 0 Then Exit Sub
         Item = viewAbschnitte.SelectedItems(0)
         ' Only a single click sets the current segment, and double-click and the menu rely on it.
         mAktAbschnitt = Item.Tag

@@ -132,6 +132,7 @@ Public Class frmViewSchleife
     ''' Stores the clicked section; double-click uses this stored value, not the current selection.
     ''' </summary>
     Private Sub viewAbschnitte_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles viewAbschnitte.Click
+        If viewAbschnitte.SelectedItems.Count = 0 Then Exit Sub
         mViewItem = viewAbschnitte.SelectedItems(0)
         mAktKnVerb = mViewItem.Tag
 
