@@ -340,6 +340,9 @@ Public Class frmViewIsoGrafik
             DrawKartenrahmen(graph, pen1, opt)
             DrawPrjInfo(graph, opt)
         End If
+        pen1.Dispose()
+        penRed.Dispose()
+        penBlue.Dispose()
     End Sub
 
     Public Overrides Sub DoAfterSetViews()

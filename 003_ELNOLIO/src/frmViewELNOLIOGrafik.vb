@@ -464,6 +464,7 @@ ExitProc:
             x2 = CSng(gi.YMax * opt.MassY)
             graph.DrawLine(objPen, x1, y1, x2, y1)
         Next jj
+        objPen.Dispose()
 
     End Sub
 
