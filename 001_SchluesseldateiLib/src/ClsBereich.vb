@@ -56,6 +56,7 @@ Public Class ClsBereich
     ''' </summary>
     Public Function List(Optional bezeichnung As String = "") As Integer
         If con.State <> ConnectionState.Open Then con.Open()
+        Dim dr As OleDbDataReader = Nothing
         Try
             Dim sql As String = "SELECT * FROM tabBereich"
             If bezeichnung.Trim.Length > 0 Then
@@ -64,7 +65,7 @@ Public Class ClsBereich
             sql &= " ORDER BY bezeichnung,nummer"
             Dim cmd As New OleDbCommand With {.Connection = con, .CommandText = sql}
             If bezeichnung.Trim.Length > 0 Then cmd.Parameters.AddWithValue("@bezeichnung", bezeichnung.ToLower)
-            Dim dr As OleDbDataReader = cmd.ExecuteReader
+            dr = cmd.ExecuteReader
             While dr.Read
                 Dim cls As New ClsBereich(con)
                 cls.Nummer = dr("nummer")
@@ -77,6 +78,7 @@ Public Class ClsBereich
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -158,6 +160,7 @@ Public Class ClsBereich
             Dim sql As String = "SELECT * FROM tabBereich WHERE nummer=" & schluessel
             Dim dr As OleDbDataReader = Nothing
             Dim x As Integer = Read(sql, dr)
+            If x = -1 Then Return -1
             If x = 0 Then
                 dr.Read()
                 Nummer = dr("nummer")
@@ -186,6 +189,7 @@ Public Class ClsBereich
             Dim sql As String = "SELECT * FROM tabBereich WHERE bezeichnung=?"
             Dim dr As OleDbDataReader = Nothing
             Dim x As Integer = Read(sql, dr, bezeichnung)
+            If x = -1 Then Return -1
             If x = 0 Then
                 dr.Read()
                 Nummer = dr("nummer")

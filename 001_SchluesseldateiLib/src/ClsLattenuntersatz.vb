@@ -40,6 +40,7 @@ Public Class ClsLattenuntersatz
         If con.State <> ConnectionState.Open Then con.Open()
 
         Dim sql As String
+        Dim dr As OleDbDataReader = Nothing
         Try
             If bezeichnung.Length = 0 Then
                 sql = "SELECT * FROM tabLattenuntersatz" &
@@ -59,7 +60,7 @@ Public Class ClsLattenuntersatz
             ' query has no placeholder and gets no parameter.
             If bezeichnung.Length > 0 Then cmd.Parameters.AddWithValue("?", bezeichnung)
 
-            Dim dr As OleDbDataReader = cmd.ExecuteReader()
+            dr = cmd.ExecuteReader()
             While dr.Read()
                 Dim _ClsLattenuntersatz As New ClsLattenuntersatz(con)
                 _ClsLattenuntersatz.Nummer = dr("nummer")
@@ -72,6 +73,7 @@ Public Class ClsLattenuntersatz
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -119,6 +121,7 @@ Public Class ClsLattenuntersatz
                 Nummer = dr("nummer")
                 Bezeichnung = dr("bezeichnung").ToString
             Else
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2
@@ -150,6 +153,7 @@ Public Class ClsLattenuntersatz
                 ' The trimmed argument is kept, not the value read from the table.
                 _bezeichnung = bezeichnung
             Else
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2

@@ -39,6 +39,7 @@ Public Class ClsMessrichtung
         If con.State <> ConnectionState.Open Then con.Open()
 
         Dim sql As String
+        Dim dr As OleDbDataReader = Nothing
         Try
             If bezeichnung.Length = 0 Then
                 sql = "SELECT * FROM tabMessrichtung" &
@@ -58,7 +59,7 @@ Public Class ClsMessrichtung
             ' query has no placeholder and gets no parameter.
             If bezeichnung.Length > 0 Then cmd.Parameters.AddWithValue("?", bezeichnung)
 
-            Dim dr As OleDbDataReader = cmd.ExecuteReader()
+            dr = cmd.ExecuteReader()
             While dr.Read()
                 Dim _ClsMessrichtung As New ClsMessrichtung(con)
                 _ClsMessrichtung.Nummer = dr("nummer")
@@ -71,6 +72,7 @@ Public Class ClsMessrichtung
             dr.Dispose()
             cmd.Dispose()
         Catch ex As Exception
+            If dr IsNot Nothing Then dr.Close()
             fehler = ex.ToString
             Return -1
         End Try
@@ -118,6 +120,7 @@ Public Class ClsMessrichtung
                 Nummer = dr("nummer")
                 Bezeichnung = dr("bezeichnung").ToString
             Else
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2
@@ -149,6 +152,7 @@ Public Class ClsMessrichtung
                 ' The trimmed argument is kept, not the value read from the table.
                 _bezeichnung = bezeichnung
             Else
+                If dr Is Nothing Then Return -1
                 dr.Close()
                 dr.Dispose()
                 Return -2
