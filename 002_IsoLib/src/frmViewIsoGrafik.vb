@@ -574,6 +574,7 @@ Public Class frmViewIsoGrafik
                 End If
                 AktView()
         End Select
+        frm.Dispose()
 
     End Sub
 
@@ -1072,6 +1073,7 @@ Fehler:
             frmInfo.Punkt = CType(pInterPkt, clsInterPunkt)
             AddHandler frmInfo.ViewGrafik, AddressOf Me.OnViewGrafikEvent
             frmInfo.ShowDialog()
+            frmInfo.Dispose()
         Else
             MsgBox("Keinen Punkt innerhalb Suchradius von 10 Pixel gefunden")
         End If
@@ -1091,6 +1093,7 @@ Fehler:
             frmInfo.Info = isolinie.H.ToString
             AddHandler frmInfo.ViewGrafik, AddressOf OnViewGrafikEvent
             frmInfo.ShowDialog()
+            frmInfo.Dispose()
         Else
             MsgBox("Keine Linie innerhalb Suchradius von 10 Pixel gefunden")
         End If
@@ -1854,6 +1857,7 @@ Fehler:
             ' The info form can ask this form to draw a line through OnViewIsoLibEvent.
             AddHandler frmInfo.IsoLib, AddressOf Me.OnViewIsoLibEvent
             frmInfo.ShowDialog()
+            frmInfo.Dispose()
         Else
             MsgBox("Keine Fläche vorhanden")
         End If

@@ -476,6 +476,7 @@ Err_:
     Private Sub MenPrgInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenPrgInfo.Click
         Dim rFrm As New FrmLogo()
         rFrm.ShowDialog()
+        rFrm.Dispose()
     End Sub
 
     Private Sub MenDoku_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenDoku.Click
@@ -843,6 +844,7 @@ err_:
         If FrmTest.ShowDialog() = DialogResult.OK Then
             Call PrgAktView()
         End If
+        FrmTest.Dispose()
     End Sub
 
     Private Sub ShowFileProtokoll()
@@ -986,6 +988,7 @@ err_:
                 MessageBox.Show("Koeffizentendatei wurde erstellt")
             End If
         End If
+        FrmFifo.Dispose()
 
 
     End Sub
@@ -1194,6 +1197,7 @@ raus_:
     Private Sub SpeicherreservierungToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpeicherreservierungToolStripMenuItem.Click
         Dim frm As New frmEditRes
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub MenCreateFileAno_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menCreateFileAno.Click
@@ -1216,6 +1220,7 @@ raus_:
                 MessageBox.Show("Punktdatei mit Anomalien wurde erstellt")
             End If
         End If
+        FrmFifo.Dispose()
 
     End Sub
 
@@ -1451,6 +1456,7 @@ raus_:
                 MessageBox.Show("LINIV-Punktdatei wurde erstellt")
             End If
         End If
+        FrmFifo.Dispose()
 
     End Sub
 

@@ -56,6 +56,7 @@ Public Class frmViewELNOLIOGrafik
             frmPInfo.Punkt = Punkt
             frmPInfo.ViewGrafikEvent = New ViewGrafikEventHandler(AddressOf OnViewGrafikEvent)
             frmPInfo.ShowDialog()
+            frmPInfo.Dispose()
         Else
             MsgBox("Keinen Punkt innerhalb Suchradius von 10 Pixel gefunden")
         End If

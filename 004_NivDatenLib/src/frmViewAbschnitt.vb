@@ -113,6 +113,7 @@ Public Class frmViewAbschnitt
                 .Strecke = mAktStrecke
                 .ShowDialog()
             End With
+            StreckeFrm.Dispose()
         Else
             MsgBox("Erst Strecke auswählen")
         End If
@@ -132,6 +133,7 @@ Public Class frmViewAbschnitt
             .PunktInfo = punktInfo
             .ShowDialog()
         End With
+        frmPunkt.Dispose()
     End Sub
 
     Private Sub txtEP_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtEP.MouseDoubleClick
@@ -147,6 +149,7 @@ Public Class frmViewAbschnitt
             .PunktInfo = punktInfo
             .ShowDialog()
         End With
+        frmPunkt.Dispose()
     End Sub
 
 End Class

@@ -294,6 +294,7 @@ Public Class frmViewLINIVPunkte
             Dim frm As New frmViewLINIVPunkt
             frm.PunktInfo = mAktPunkt
             frm.ShowDialog()
+            frm.Dispose()
         Else
             MsgBox("Erst Punkt auswählen")
         End If

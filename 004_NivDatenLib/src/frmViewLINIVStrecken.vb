@@ -192,6 +192,7 @@ Public Class frmViewLINIVStrecken
             tfrm = New frmViewLINIVStrecke()
             tfrm.Strecke = mAktStrecke
             tfrm.ShowDialog()
+            tfrm.Dispose()
         Else
             MsgBox("Erst Strecke auswählen")
         End If

@@ -61,24 +61,28 @@ Public Class frmViewZWIRNHRStrecke
         Dim frmViewLINIVPunkt As New frmViewLINIVPunkt
         frmViewLINIVPunkt.PunktInfo = mStrecke.Hin.PunktA
         frmViewLINIVPunkt.ShowDialog()
+        frmViewLINIVPunkt.Dispose()
     End Sub
 
     Private Sub cmdPunktE_Click(sender As Object, e As EventArgs) Handles cmdPunktE.Click
         Dim frmViewLINIVPunkt As New frmViewLINIVPunkt
         frmViewLINIVPunkt.PunktInfo = mStrecke.Hin.PunktE
         frmViewLINIVPunkt.ShowDialog()
+        frmViewLINIVPunkt.Dispose()
     End Sub
 
     Private Sub cmdHin_Click(sender As Object, e As EventArgs) Handles cmdHin.Click
         Dim frmViewZWIRNStrecke As New frmViewZWIRNStrecke
         frmViewZWIRNStrecke.Strecke = mStrecke.Hin
         frmViewZWIRNStrecke.ShowDialog()
+        frmViewZWIRNStrecke.Dispose()
     End Sub
 
     Private Sub cmdRueck_Click(sender As Object, e As EventArgs) Handles cmdRueck.Click
         Dim frmViewZWIRNStrecke As New frmViewZWIRNStrecke
         frmViewZWIRNStrecke.Strecke = mStrecke.Rueck
         frmViewZWIRNStrecke.ShowDialog()
+        frmViewZWIRNStrecke.Dispose()
     End Sub
     Private Sub frmViewZWIRNHRStrecke_Move(sender As Object, e As EventArgs) Handles MyBase.Move
         ' Id 2 marks a move. It fires on every position change while dragging.

@@ -183,12 +183,14 @@ Public Class frmViewZWIRNStrecke
         Dim oView As New frmViewLINIVPunkt
         oView.PunktInfo = mAktStrecke.PunktA
         oView.ShowDialog()
+        oView.Dispose()
     End Sub
 
     Private Sub cmdPunktE_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPunktE.Click
         Dim oView As New frmViewLINIVPunkt
         oView.PunktInfo = mAktStrecke.PunktE
         oView.ShowDialog()
+        oView.Dispose()
     End Sub
 
     ''' <summary>

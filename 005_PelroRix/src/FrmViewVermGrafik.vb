@@ -1859,6 +1859,7 @@ Ausgang:
         If frmEditOption.ShowDialog = Windows.Forms.DialogResult.OK Then
             mOptPrint.BerechneBlattschnitte(mIdSystemLage)
         End If
+        frmEditOption.Dispose()
     End Sub
 
     ''' <summary>
@@ -2231,6 +2232,7 @@ Ausgang:
             mAktPKZ = frmEditPKZ.PKZ
             MarkerPunktByPKZ(mAktPKZ, mOptView)
         End If
+        frmEditPKZ.Dispose()
     End Sub
 
     Public Overridable Sub MarkerPunktByPKZ(ByVal PKZ As String)
