@@ -146,7 +146,7 @@ Partial Module modKtUmform2D64
   ''' <summary>
   ''' KTL and KTR appear here and in the other NNEI routines, but not in the NATN routines.
   ''' </summary>
-  Public Declare Sub NNEINEXS_64 Lib "koordtrans64.dll" Alias "NNEINEXS" (ByRef indPAS As Integer, ByRef YST As Double, ByRef XST As Double, ByRef anzVMS As Integer, ByRef KTJ As Integer, ByRef KTI As Integer, ByRef KTL As Integer, ByRef KTR As Integer, ByRef STH As Double, ByRef ATH As Double, ByRef BTH As Double, ByRef indVMS As Integer, ByRef yp1 As Double, ByVal xp1 As Double, ByRef yp2 As Double, ByVal xp2 As Double, ByRef indvorPAS As Integer, ByRef ind2PAS As Integer, ByRef ind2nextPAS As Integer, ByRef ind2lastPAS As Integer, ByRef returnkennung As Integer, ByRef fehlerkennung As Integer)
+  Public Declare Sub NNEINEXS_64 Lib "koordtrans64.dll" Alias "NNEINEXS" (ByRef indPAS As Integer, ByRef YST As Double, ByRef XST As Double, ByRef anzVMS As Integer, ByRef KTJ As Integer, ByRef KTI As Integer, ByRef KTL As Integer, ByRef KTR As Integer, ByRef STH As Double, ByRef ATH As Double, ByRef BTH As Double, ByRef indVMS As Integer, ByRef yp1 As Double, ByRef xp1 As Double, ByRef yp2 As Double, ByRef xp2 As Double, ByRef indvorPAS As Integer, ByRef ind2PAS As Integer, ByRef ind2nextPAS As Integer, ByRef ind2lastPAS As Integer, ByRef returnkennung As Integer, ByRef fehlerkennung As Integer)
 
   Public Declare Sub NNEIRAUS_64 Lib "koordtrans64.dll" Alias "NNEIRAUS" (ByRef anzVMS As Integer, ByRef KTJ As Integer, ByRef KTI As Integer, ByRef KTL As Integer, ByRef KTR As Integer, ByRef STH As Double, ByRef ATH As Double, ByRef BTH As Double, ByRef minAuwi As Double, ByRef fehlerkennung As Integer)
 
