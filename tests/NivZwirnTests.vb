@@ -33,6 +33,9 @@ Public Class NivZwirnTests
         ' (233456 - 235000 + 233470 - 235030) * 0,01 mm, bei VERSION 13 halbiert
         Assert.Equal(-0.01552, S.Dh, 9)
         Assert.Equal(110, S.Weg)
+        ' ein zweiter Lauf rechnet den Weg neu, statt ihn aufzuaddieren
+        Strecken.BerechneDHWeg()
+        Assert.Equal(110, S.Weg)
 
         Dim Datei As String = Path.GetTempFileName()
         Try
@@ -98,6 +101,8 @@ Public Class NivZwirnTests
         Assert.Contains("ausserhalb", CType(Str(1), PelroRix.clsErrCol).Name)
 
         Strecken = Lesen()
+        ' 50 (Temperatur fehlt) in der ersten Strecke zählt nicht für den Bereich
+        CType(Strecken(0), clsZWIRNStrecke).Hd("LU_TEMP") = "50"
         Dim Kopf As ArrayList = MakeProtHeaderdaten(Strecken, Tab, False)
         Dim Zeilen As List(Of String) = Kopf.Cast(Of String).ToList()
         Assert.Equal("  3512 ", Zeilen(Zeilen.IndexOf("Arbeitsbereich(e):") + 1))

@@ -62,6 +62,11 @@ Public Class PelroRixTests
     Public Sub FormulareMitRessourcenOeffnen()
         For Each frm As Form In New Form() {New PelroRix.frmErrColBox, New PelroRix.frmFileToFile, New PelroRix.frmTwoFileToFile}
             frm.Show()
+            ' ein Dateiname ohne Ordner: die Ausgabe wird daneben vorgeschlagen, nicht im Wurzelordner
+            If TypeOf frm Is PelroRix.frmFileToFile Then
+                Feld(frm, "txtFileIn").Text = "probe.dat"
+                Assert.Equal("probe.txt", Feld(frm, "txtFileOut").Text)
+            End If
             frm.Close()
         Next
     End Sub
@@ -81,6 +86,26 @@ Public Class PelroRixTests
         Dim wieder As New PelroRix.clsYXKoordinaten
         Assert.Null(wieder.ReadFromFileOri(datei))
         Assert.Equal(5720000.0, CType(wieder(2), PelroRix.clsYXKoordinate).X)
+        ' eine Linie über die erste Kante schneidet das Polygon dort
+        Dim ys, xs As Double
+        Assert.Equal(0, wieder.GetCrossByLine(32515000, 5708000, 32515000, 5710000, ys, xs))
+        Assert.Equal(5709000.0, xs, 3)
+
+        ' eine Zeile ohne Zahl bricht das Lesen ab, die Datei bleibt nicht offen
+        IO.File.WriteAllText(datei, "abc 5")
+        Assert.ThrowsAny(Of Exception)(Function() New PelroRix.clsYXKoordinaten().ReadFromFileOri(datei))
+        Assert.Equal(0, poly.SaveFileAs(datei, "0.000"))
+    End Sub
+
+    <Fact>
+    Public Sub PunkteZuNahBeieinander()
+        ' derselbe Punkt doppelt und ein dritter an derselben Stelle: jedes Paar einmal gemeldet
+        Dim liste As New ArrayList
+        For Each pkz As String In {"A", "A", "B"}
+            liste.Add(New PelroRix.clsVermPunkt With {.PKZ = pkz, .YStr = "100", .XStr = "200"})
+        Next
+        Dim err As PelroRix.clsErrCol = New IsoLib.clsInterPunkte().CheckLageDoppelt(liste, 0.1)
+        Assert.Equal({"A-A", "A-B"}, err.Cast(Of PelroRix.clsErrCol).Select(Function(e) e.Name))
     End Sub
 
     <Fact>
@@ -228,6 +253,8 @@ Public Class PelroRixTests
                 Next
             Next
             Assert.True(rot > 0)
+            ' der Maßstab der Legende folgt dem Einpassen
+            Assert.Equal(frm.OptView.MassfaktorY, frm.OptView.MassYWert * frm.OptView.MassY, 6)
             ' TK25-Blattlinien über SchnitteY/SchnitteX (Ini2 im ETRS89)
             Dim blatt As PelroRix.clsTKBlattschnitte = frm.OptView.Blattschnitte
             Assert.Contains(blatt.SchnitteY.Cast(Of PelroRix.clsGitterlinie), Function(l) l.IsTKLinie)
