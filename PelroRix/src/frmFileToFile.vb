@@ -178,15 +178,6 @@ Public Class frmFileToFile
 
     End Sub
 
-    Private Function SameFile(ByVal a As String, ByVal b As String) As Boolean
-        Try
-            Return String.Equals(System.IO.Path.GetFullPath(a), System.IO.Path.GetFullPath(b), _
-                                 StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            Return String.Equals(a, b, StringComparison.OrdinalIgnoreCase)
-        End Try
-    End Function
-
     Private Sub frmFileToFile_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.lblFileIn.Text = mBezFileIn
         Me.lblFileOut.Text = mBezFileOut

@@ -276,14 +276,6 @@ Public Class frmTwoFileToFile
         Me.Close()
     End Sub
 
-    Private Function SameFile(ByVal a As String, ByVal b As String) As Boolean
-        Try
-            Return String.Equals(System.IO.Path.GetFullPath(a), System.IO.Path.GetFullPath(b), StringComparison.OrdinalIgnoreCase)
-        Catch ex As Exception
-            Return String.Equals(a, b, StringComparison.OrdinalIgnoreCase)
-        End Try
-    End Function
-
 #End Region
 
 #Region "New"

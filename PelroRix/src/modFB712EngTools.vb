@@ -380,6 +380,17 @@ L0:
     Public Function ChangePunktToKommaDbl(ByVal str As String) As Double
         ChangePunktToKommaDbl = CDbl(ChangePunktToKomma(str))
     End Function
+    ''' <summary>
+    ''' True when both names lead to the same file, compared as full paths and ignoring letter
+    ''' case; a name that is no valid path is compared as it stands.
+    ''' </summary>
+    Friend Function SameFile(ByVal a As String, ByVal b As String) As Boolean
+        Try
+            Return String.Equals(System.IO.Path.GetFullPath(a), System.IO.Path.GetFullPath(b), StringComparison.OrdinalIgnoreCase)
+        Catch ex As Exception
+            Return String.Equals(a, b, StringComparison.OrdinalIgnoreCase)
+        End Try
+    End Function
 
     ''' <summary>
     ''' Direction from A to E in degrees, counted from the +x axis towards +y, in the range [0,
