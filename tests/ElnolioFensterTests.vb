@@ -272,7 +272,12 @@ Public Class ElnolioFensterTests
         Assert.True(G.Iso.IsoFlaechen.AnzSchwellwertflaechen > 0)
         n = Gezeichnet(G)
         Klicke(G, "auf Umring begrenzen")
-        Assert.True(Gezeichnet(G) < n)
+        Dim Begrenzt As Integer = Gezeichnet(G)
+        Assert.True(Begrenzt < n)
+        ' ein Umring, dessen Berechnung fehlschlug, ist leer: dann wird nichts begrenzt
+        G.Umring = New PelroRix.clsYXKoordinaten
+        G.AktView()
+        Assert.True(Gezeichnet(G) > Begrenzt)
 
         ' Isolinien für DigiAtlas: Koordinaten der Linien für einen MULTILINESTRING (UTM ohne Zone)
         Dim Sql As String = Path.Combine(Verz, "isolinien.txt")
@@ -333,6 +338,8 @@ Public Class ElnolioFensterTests
             Klicke(G, "Karte hinterlegen")
             Dim Karte As PelroRix.clsWebMap = G.Map
             Assert.Equal(G.Pic.Image.Size, Karte.ImgKarte.Size)
+            ' UTM-Rechtswerte mit Zone 32, auch bei einer zweiten Anfrage
+            Assert.Contains("&SRS=EPSG:25832&", Karte.GetUrl())
             ' Gitterlinie des Servers beim ersten vollen Kilometer des verlangten Ausschnitts
             ' (Rechtswerte ohne Zone), in der Karte und darunter in der Grafik
             Dim Linie As Integer = CInt((Math.Ceiling(Karte.Ya / 1000) * 1000 - Karte.Ya) / (Karte.Ye - Karte.Ya) * Karte.Breite)
@@ -368,6 +375,13 @@ Public Class ElnolioFensterTests
                     End Sub))
         Assert.Equal("3", Ini.Read("ELNOLIO", "Ordnung", "", ""))
         Assert.Equal("mousepad", Ini.Read("ELNOLIO", "Name Editor", "", ""))
+        ' eine Ordnung, die keine Zahl ist, wird gemeldet und nicht übernommen
+        Using E As New FrmEditPrg
+            E.Show()
+            E.ctrlVerw.txtOrdnung.Text = "x"
+            Assert.Equal({"Ordnung, Schwerestatus oder Genauigkeitsart nicht numerisch"}, MitDialogen(Sub() E.cmdOK.PerformClick()))
+        End Using
+        Assert.Equal(3, gOptPrg.Ordnung)
         Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Path.Combine(Verz, "fenster.ini"))))
         Assert.Equal("3", Fenster(Of frmEditPrj)("Verfahrenseinstellungen").ctrlVerw.txtOrdnung.Text)
     End Sub
@@ -390,6 +404,7 @@ Public Class ElnolioFensterTests
         Frm.LetzteMeldungenToolStripMenuItem.PerformClick()
         Dim Info As PelroRix.frmErrCol = Fenster(Of PelroRix.frmErrCol)("Infofenster")
         Dim Meldungen As List(Of String) = Baum(CType(Feld(Info, "mTree"), TreeView).Nodes)
+        Assert.Contains("Verfahren " & Path.Combine(Verz, "fehlt.ini") & " nicht gefunden", Meldungen)
         Dim Menu As ContextMenuStrip = Feld(Info, "mTree").ContextMenuStrip
 
         Dim Ablage As String = Path.Combine(Verz, "meldungen.txt")

@@ -147,11 +147,17 @@ Public Class ElnolioJobTests
 
     <Fact>
     Public Sub VerfahrenseinstellungenAendernUndSpeichern()
+        File.SetLastWriteTime(Datei("test.psi170"), New Date(2024, 12, 15, 10, 31, 0))
+        Ini.Write("ELNOLIO", "FileIso", "iso.txt", Datei("test.ini"))
         Using Frm As FrmMain = Hauptfenster()
             MitDialogen(Sub() Frm.PrjOpenNeu(Datei("test.ini")))
             Dim Fenster As frmEditPrj = Einstellungen(Frm)
             Assert.Equal("Musterdorf", Fenster.txtArbeitsname.Text)
+            ' eine Genauigkeitsart, die keine Zahl ist, wird gemeldet, und das Verfahren bleibt, wie es war
             Fenster.txtArbeitsname.Text = "Neustadt"
+            Fenster.ctrlVerw.txtArtGenau.Text = "x"
+            Assert.Equal({"Ordnung, Schwerestatus oder Genauigkeitsart nicht numerisch"}, MitDialogen(Sub() Fenster.cmdOK.PerformClick()))
+            Assert.Equal("Musterdorf", Verfahren(Frm).Arbeitsname)
             Fenster.txtArchivJahr.Text = "2025"
             Fenster.txtArchivAkteNr.Text = "11"
             Fenster.txtFileLINIV.Text = Datei("neu.p170")
@@ -165,8 +171,19 @@ Public Class ElnolioJobTests
 
             Dim Gelesen As New ClsELNOLIODoc
             Assert.Null(Gelesen.OpenProjekt(Datei("test.ini")))
-            Assert.Equal({"Neustadt", "2025", "11", "5", "2", "3", Ordner & "\neu.p170"},
-                         {Gelesen.Arbeitsname, Gelesen.ArchivJahr, Gelesen.ArchivAktNr, CStr(Gelesen.Genau), CStr(Gelesen.ArtInt), CStr(Gelesen.Workmodus), Gelesen.FileLINIV})
+            Assert.Equal({"Neustadt", "2025", "11", "5", "2", "3", Ordner & "\neu.p170", ""},
+                         {Gelesen.Arbeitsname, Gelesen.ArchivJahr, Gelesen.ArchivAktNr, CStr(Gelesen.Genau), CStr(Gelesen.ArtInt), CStr(Gelesen.Workmodus), Gelesen.FileLINIV, Gelesen.FileIso})
+
+            ' die Verfahrensdatei lässt sich nicht mehr schreiben: das Speichern der Einstellungen und
+            ' das beim Schließen melden es
+            File.Delete(Datei("test.ini"))
+            Directory.CreateDirectory(Datei("test.ini"))
+            Assert.EndsWith(" - Fehlermeldungen", MitDialogen(Sub() Einstellungen(Frm).cmdOK.PerformClick()).Single())
+            Verfahren(Frm).ViewsGrafik += 1
+            Dim Meldung As String = ""
+            Assert.EndsWith(" - Fehlermeldungen", MitDialogen(Sub() Frm.menPrjClose.PerformClick(), DialogResult.Yes,
+                Sub(d) If TypeOf d Is PelroRix.frmErrCol Then Meldung = CType(d, PelroRix.frmErrCol).Err.Name).Last())
+            Assert.Equal("Fehler beim Schreiben der Verfahrensdatei " & Datei("test.ini"), Meldung)
             Frm.Close()
         End Using
     End Sub
@@ -297,6 +314,11 @@ Public Class ElnolioJobTests
         Using Frm As FrmMain = Hauptfenster()
             Assert.Empty(MitDialogen(Sub() Frm.PrjOpenNeu(Datei("test.ini"))))
             Assert.NotNull(Verfahren(Frm).Iso)
+            ' in einen Ordner, in dem keine Datei angelegt werden kann: Fehlermeldung, das Verfahren bleibt bei seiner Iso-Datei
+            Dim Texte As List(Of String) = MitDialogen(Sub() Frm.menSaveIso.PerformClick(), Pruefe:=Sub(d) If Not TypeOf d Is PelroRix.frmErrCol Then Waehle(Frm.FileDiaSave, "/proc/iso_neu.txt"))
+            Assert.Equal("Save As", Texte(0))
+            Assert.EndsWith(" - Fehlermeldungen", Texte(1))
+            Assert.Equal(Ordner & "\iso.txt", Verfahren(Frm).FileIso)
             Assert.Equal({"Save As"}, MitDialogen(Sub() Frm.menSaveIso.PerformClick(), Pruefe:=Sub(d) Waehle(Frm.FileDiaSave, Datei("iso_neu.txt"))))
             Dim Daten As Func(Of String, IEnumerable(Of String)) = Function(n) File.ReadAllLines(Datei(n)).Where(Function(z) Not z.StartsWith("*") AndAlso Not z.StartsWith("BEZUGSDATEI"))
             Assert.Equal(Daten("iso.txt"), Daten("iso_neu.txt").Take(9))

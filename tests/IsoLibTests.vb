@@ -226,6 +226,78 @@ Public Class IsoLibTests
         Assert.Equal({5000.0, 5100.0}, {Xs.Min(), Xs.Max()})
     End Sub
 
+    ''' <summary>
+    ''' Die Zellenliste der Isoflächen: Lage unter dem Gitter, Gruppen und Umringe über
+    ''' Spaltengrenzen, Marken nach dem Begrenzen auf einen Umring und der Umring um Stützpunkte an
+    ''' eine schon gefüllte Liste.
+    ''' </summary>
+    <Fact>
+    Public Sub FlaechenlisteLageGruppenUndUmringe()
+        Dim Iso As clsIso3 = EbenenIso()
+        Assert.Null(Iso.IniGitter(50.0))
+        Assert.Null(Iso.MakeIsoFlaechenGrpBySchwellwert(3.0, clsIso2Flaechen.USESCHWELLWERT_WERT))
+        Dim F As clsIso2Flaechen = Iso.IsoFlaechen
+        Assert.Equal(4, F.AnzY)
+        ' unter dem Gitter liegt keine Zelle, auch nicht in der vorigen Spalte
+        Assert.Equal(-1, F.GetIdxFlaecheByPos(990, 5060))
+
+        ' Zellen (Spalte, Zeile) (0,2) und (1,3) hängen über Eck zusammen, (1,0) und (2,0) nebeneinander
+        For i As Integer = 0 To F.Count - 1
+            CType(F(i), clsIso2Flaeche).IdxItemScala = If({2, 4, 7, 8}.Contains(i), 0, 1)
+        Next
+        F.MakeGruppen2(0, False)
+        Assert.Equal(2, F.Gruppen.Count)
+        Assert.Equal(CType(F(4), clsIso2Flaeche).KeyGruppe, CType(F(8), clsIso2Flaeche).KeyGruppe)
+        Assert.Equal(CType(F(2), clsIso2Flaeche).KeyGruppe, CType(F(7), clsIso2Flaeche).KeyGruppe)
+
+        ' Umring der letzten Zelle der ersten und der ersten der zweiten Spalte: die Lücke
+        ' zwischen ihnen wird mit den Zellen (1,1) und (0,2) gefüllt
+        For Each i As Integer In {3, 4}
+            CType(F(i), clsIso2Flaeche).AddMarker(2 ^ 12)
+        Next
+        Assert.Equal({4, 5, 2, 3}, F.GetFlaechenUmring(2 ^ 12, 2 ^ 13).Cast(Of Integer)())
+
+        ' auf einen Umring um die linke untere Ecke begrenzt; die Marken lassen sich noch löschen
+        Dim Dreieck As New PelroRix.clsYXKoordinaten
+        For Each P As Double() In {New Double() {1000, 5000}, New Double() {1120, 5000}, New Double() {1000, 5120}, New Double() {1000, 5000}}
+            Dreieck.Add(New PelroRix.clsYXKoordinate(P(0), P(1)))
+        Next
+        F.LimitByUmring(Dreieck)
+        Assert.Null(F(15))
+        F.SubMarker(2 ^ 12)
+        Assert.False(CType(F(0), clsIso2Flaeche).IsMarker(2 ^ 12))
+
+        ' Umring um fünf Stützpunkte, angehängt an eine Liste, die schon drei Punkte hält
+        Dim Stuetz As New SortedList
+        For Each P As Double() In {New Double() {0, 0}, New Double() {100, 0}, New Double() {0, 100}, New Double() {100, 100}, New Double() {40, 60}}
+            Stuetz.Add(Stuetz.Count, New PelroRix.clsYXKoordinate(P(0), P(1)))
+        Next
+        Dim Liste As New PelroRix.clsYXKoordinaten
+        For i As Integer = 1 To 3
+            Liste.Add(New PelroRix.clsYXKoordinate(-i, -i))
+        Next
+        Assert.Null(clsIso2Flaechen.MakeUmringByNNEIUMRI(Stuetz, 100, Liste))
+    End Sub
+
+    ''' <summary>
+    ''' Isoeinstellungen: ein Abstand, der keine Zahl ist, wird mit OK gemeldet, das Fenster bleibt
+    ''' offen und die Werte bleiben, wie sie waren.
+    ''' </summary>
+    <Fact>
+    Public Sub IsoeinstellungenNurMitZahlen()
+        Using D As New frmEditIsoOptions With {.DHoeli = 1, .DGili = 100, .Schwellwert = 0, .DFlaeche = "1"}
+            D.Show()
+            Feld(D, "txtHoeli").Text = "x"
+            Assert.Equal({"Isolinienabstand, Gitterlinienabstand oder Schwellwert nicht numerisch"},
+                         MitDialogen(Sub()
+                                         CType(Feld(D, "cmdOK"), Button).PerformClick()
+                                         If D.Visible Then D.Close()
+                                     End Sub))
+            Assert.True(D.Visible)
+            Assert.Equal(1.0, D.DHoeli)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub DreiDAnsichtAufGelaendemodell()
         ' wie frmViewIsoGrafik.Show3D: Überhöhung auf 1000 Einheiten, Gitter aus clsIso3

@@ -741,6 +741,7 @@ Public Class ClsELNOLIODoc
         End If
         ParaName = "QuelleUmring"
         retLong = WritePrivateProfileString(UeberschriftIniString, ParaName, ParaValue, pfad)
+        If retLong = 0 Then purErrCol.AddString("Datei konnte nicht geschrieben werden")
 
         mChanged = False
 

@@ -31,6 +31,7 @@ Public Class FrmEditPrg
     '-----------------------------------------------------
     '  Übernahme und Speichern neuer Werte
     Private Sub CmdOK_Click(sender As Object, e As EventArgs) Handles cmdOK.Click
+        If Not ctrlVerw.WerteNumerisch() Then Me.DialogResult = DialogResult.None : Exit Sub
 
         ' Verwaltungsdaten
         gOptPrg.Ordnung = ctrlVerw.txtOrdnung.Text

@@ -131,6 +131,7 @@ Public Class FrmMain
         Call SetStandard(rPrj)
 
         rErr = rPrj.OpenProjekt(Filename)
+        If Not rErr Is Nothing Then rErrCol.AddCol(rErr)
         ' Only ErrCode -1 from OpenProjekt ends the open here. Any other result goes on to
         ' CheckData.
         If rErr Is Nothing OrElse rErr.ErrCode <> -1 Then
@@ -618,7 +619,10 @@ err_:
     Private Sub PrjSave()
         ' Speichern des Projekts
         '-----------------------
-        mAktPrj.SaveProjekt()
+        mErr = mAktPrj.SaveProjekt()
+        If Not mErr Is Nothing Then
+            ShowErrCol(mErr)
+        End If
         Call PrjAktView()
     End Sub
 
@@ -1603,11 +1607,14 @@ err_:
                         mAktPrj.Iso.FileBezug = mAktPrj.FileIn
                     End If
 
+                    rErr = mAktPrj.Iso.WriteToFile(FileDiaSave.FileName)
+                    If Not rErr Is Nothing Then
+                        GoTo err_
+                    End If
+
                     ' FileIso is set before SaveProjekt so that the saved project file names the
                     ' iso file just written.
                     mAktPrj.FileIso = FileDiaSave.FileName
-
-                    rErr = mAktPrj.Iso.WriteToFile(FileDiaSave.FileName)
 
                     rErr = mAktPrj.SaveProjekt
                     UpdateProjektFrm()

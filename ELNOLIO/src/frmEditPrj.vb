@@ -28,6 +28,7 @@ Public Class frmEditPrj
 
     Private Sub SaveValues()
         ' save all files and settings
+        If Not ctrlVerw.WerteNumerisch() Then Exit Sub
         Dim ArtIntOld As Integer = mPrj.ArtInt
         ' Old values are captured before any assignment so the check after SaveProjekt can tell
         ' whether something the main window depends on changed.
@@ -38,7 +39,7 @@ Public Class frmEditPrj
         ' A changed interpolation type drops the cached Iso and Interpol data, so nothing built
         ' under the old type is kept.
         If ArtIntOld <> ctrlAblauf.ArtInt Then
-            mPrj.FileIso = ""
+            txtFileIso.Text = ""
             mPrj.Iso = Nothing
             mPrj.Interpol = Nothing
         End If
@@ -48,8 +49,6 @@ Public Class frmEditPrj
         mPrj.FileGrenze = txtFileUmring.Text
         mPrj.FileIso = txtFileIso.Text
         mPrj.IsUmringGrenze = chkGrenze.Checked
-        ' A non-numeric entry makes CInt throw here, after the file fields are already set on mPrj
-        ' but before SaveProjekt runs.
         mPrj.Ordnung = CInt(Me.ctrlVerw.txtOrdnung.Text)
         mPrj.Genau = CInt(Me.ctrlVerw.txtArtGenau.Text)
         mPrj.Schwerestatus = CInt(Me.ctrlVerw.txtSchwerestatus.Text)
@@ -58,7 +57,8 @@ Public Class frmEditPrj
         mPrj.Arbeitsname = Me.txtArbeitsname.Text
         mPrj.ArchivJahr = Me.txtArchivJahr.Text
         mPrj.ArchivAktNr = Me.txtArchivAkteNr.Text
-        mPrj.SaveProjekt()
+        Dim rErr As PelroRix.clsErrCol = mPrj.SaveProjekt()
+        If Not rErr Is Nothing Then PelroRix.ShowErrCol(rErr)
 
         ' Only the interpolation type, boundary file, boundary flag and iso file notify the main
         ' window; names, archive data and the ctrlVerw values are saved without notice.

@@ -27,7 +27,7 @@ Partial Public Class clsIso2Flaechen
 
         lastIdx = CInt(rUmringUr.Item(0))
 
-        lastYIdx = CInt((lastIdx + 1) / mAnzY)
+        lastYIdx = lastIdx \ mAnzY
         lastXIdx = lastIdx - lastYIdx * mAnzY
 
         Umring.Add(lastIdx)
@@ -35,7 +35,7 @@ Partial Public Class clsIso2Flaechen
             For i = 1 To rUmringUr.Count - 1
                 idx = CInt(rUmringUr.Item(i))
 
-                yMittel = CInt((idx + 1) / mAnzY)
+                yMittel = idx \ mAnzY
                 xMittel = idx - yMittel * mAnzY
                 If (Math.Abs(yMittel - lastYIdx) > 1) Or (Math.Abs(xMittel - lastXIdx) > 1) Then
                     ' Sonderbehandlung, da eine Fläche fehlt
@@ -160,7 +160,7 @@ weiter2:
             Dim x As Integer
 
             Y = CInt(Math.Floor(yi / mGili))
-            If Y > mAnzY - 1 Then
+            If Y < 0 Or Y > mAnzY - 1 Then
                 Return -1
             End If
 
@@ -542,7 +542,7 @@ JUMPGefFla:
 
         For idx = 0 To Count - 1
             rfla = CType(Me.Item(idx), clsIso2Flaeche)
-            If rfla.IsMarker(idmarker) Then
+            If rfla IsNot Nothing AndAlso rfla.IsMarker(idmarker) Then
                 rfla.SubMarker(idmarker)
             End If
         Next
@@ -722,6 +722,7 @@ JUMPGefFla:
         Dim anzEinf As Integer
         Dim idxUmri As Integer
         Dim ErrCol As New clsErrCol(-2)
+        Dim AnzVorher As Integer = Umring.Count
 
         anzSTP = pSTP.Count
 
@@ -820,7 +821,7 @@ JUMPGefFla:
 
             ' Second stop condition besides ianf = 1: a ring has no more points than there are
             ' support points, which bounds the loop.
-            If (Umring.Count > pSTP.Count) Then
+            If (Umring.Count - AnzVorher > pSTP.Count) Then
                 ErrCol.AddString("Fehler: Anzahl Umringpunkte größer Anzahl Stützpunkte", 0)
                 Exit Do
             End If
@@ -886,6 +887,7 @@ Labres:
                 ' zuerst alle Flächen von Idx-Wertebereich markieren
                 For ParallelFli = 0 To mAnzY - 1
                     bOK = False
+                    rGruppeNw = Nothing : rGruppeWw = Nothing : rGruppeNo = Nothing : rGruppeWe = Nothing
                     idxFlaeche = Zeile * AnzY + ParallelFli
                     rFlaeche = CType(Me.Item(idxFlaeche), clsIso2Flaeche)
 

@@ -1328,7 +1328,11 @@ Label_Exit:
         Dim wr As System.IO.StreamWriter
         Dim e As clsErrCol = Nothing
 
-        wr = New System.IO.StreamWriter(FileOut)
+        Try
+            wr = New System.IO.StreamWriter(FileOut)
+        Catch
+            wr = Nothing
+        End Try
         If wr Is Nothing Then
             e = New clsErrCol("Datei " & FileOut & " konnte nicht geöffnet werden")
         Else

@@ -2,7 +2,7 @@ Imports PelroRix.modFB712EngTools
 
 ''' <summary>
 ''' The caller sets the properties before showing the dialog and reads them back afterwards; they
-''' change only on OK with a numeric grading.
+''' change only on OK with numeric entries.
 ''' </summary>
 Public Class frmEditIsoOptions
     ' Schnittstelle zu Form frmEditIsOptions
@@ -94,12 +94,18 @@ Public Class frmEditIsoOptions
     End Sub
 
     ''' <summary>
-    ''' Runs on every close, but takes values over only after OK. A non-numeric grading cancels the
+    ''' Runs on every close, but takes values over only after OK. A non-numeric entry cancels the
     ''' close and clears mOK, so the dialog stays open.
     ''' </summary>
     Private Sub frmEditIsoOptions_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' get new Values
         If mOK = True Or Me.DialogResult = DialogResult.OK Then ' Mono closes on the button's DialogResult before cmdOK_Click
+            If Not (IsNumeric(txtGili.Text) And IsNumeric(txtHoeli.Text) And IsNumeric(txtSchwellwert.Text)) Then
+                MsgBox("Isolinienabstand, Gitterlinienabstand oder Schwellwert nicht numerisch")
+                mOK = False
+                e.Cancel = True
+                Exit Sub
+            End If
             If mEditDFlaeche = True Then
                 If IsNumeric(txtDFlaeche.Text) = False Then
                     MsgBox("Abstufung Isoflächen nicht numerisch")

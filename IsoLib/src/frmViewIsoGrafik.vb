@@ -1580,7 +1580,8 @@ Fehler:
         Dim i As Integer
         Dim pt As clsYXKoordinate
         ' Umring must be set when VIEWISO_INUMRING is on. DoAfterChangeViewIso builds it when that
-        ' view is switched on.
+        ' view is switched on. A failed calculation leaves it empty, and nothing is clipped.
+        If Umring.Count = 0 Then Exit Sub
         Dim ptArr() As Point = New Point(Umring.Count - 1) {}
         Dim ptInt As Point
         Dim gPath As New System.Drawing.Drawing2D.GraphicsPath

@@ -164,7 +164,7 @@ Public Class clsKalSpuren
 
         If KeyAktLatte <> -1 Then
             AddWHERE1(SQLWhere)
-            SQLWhere = SQLWhere & "((tabLatte.nummer) = " & KeyAktLatte & ")"
+            SQLWhere = SQLWhere & "(TabSpuren.KeyKal IN (SELECT KeyKalTeilung FROM TabKalsTeilungen WHERE KeyLatte = ?))"
         End If
 
         If SQLWhere <> "" Then
@@ -173,6 +173,7 @@ Public Class clsKalSpuren
 
         Try
             Dim da As OleDbDataAdapter = New OleDb.OleDbDataAdapter(simpleSQL, rConn)
+            If KeyAktLatte <> -1 Then da.SelectCommand.Parameters.AddWithValue("@KeyLatte", KeyAktLatte)
             da.Fill(ds, "tmpTab")
             mConn = rConn
             ReadSelectedForListe = SetDSToListe(ds)

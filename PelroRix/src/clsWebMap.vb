@@ -227,17 +227,19 @@ Public Class clsWebMap
             yOffset = CInt(Int(mYa / 1000000))
 
             ' Eastings above 30 million carry a UTM zone prefix in the millions. It is cut off and
-            ' reused in the SRS code. Example: Ya 32 567 000 gives yOffset 32, Ya 567 000 and EPSG
-            ' 25832. This writes back into mYa and mYe, so a second call sees the stripped values.
+            ' reused in the SRS code. Example: Ya 32 567 000 gives yOffset 32, BBOX easting 567 000
+            ' and EPSG 25832. mYa and mYe keep the prefix, so a second call gives the same request.
+            Dim yaBBox As Double = mYa
+            Dim yeBBox As Double = mYe
             If yOffset > 30 Then    'Zone 33 oder höher
                 flgUTM = True
-                mYa -= yOffset * 1000000
-                mYe -= yOffset * 1000000
+                yaBBox -= yOffset * 1000000
+                yeBBox -= yOffset * 1000000
             End If
 
-            yy1 = ChangeKommaToPunkt(mYa.ToString)
+            yy1 = ChangeKommaToPunkt(yaBBox.ToString)
             xx1 = ChangeKommaToPunkt(mXa.ToString)
-            yy2 = ChangeKommaToPunkt(mYe.ToString)
+            yy2 = ChangeKommaToPunkt(yeBBox.ToString)
             xx2 = ChangeKommaToPunkt(mXe.ToString)
 
             qBBox = "&BBOX=" + yy1 + "," + xx1 + "," + yy2 + "," + xx2

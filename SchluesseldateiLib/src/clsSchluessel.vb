@@ -713,7 +713,7 @@ Public Class ClsAblesefolge
                 dr.Read()
                 Nummer = dr("nummer")
                 _bezeichnung = bezeichnung
-                Liniv = dr("liniv")
+                Liniv = dr("linivkennung")
             Else
                 If dr Is Nothing Then Return -1
                 dr.Close()
